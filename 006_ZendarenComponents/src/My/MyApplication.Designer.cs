@@ -1,0 +1,14 @@
+namespace Zendaren.Components.My {
+    
+    
+    // NOTE: This file is auto-generated; do not modify it directly.  To make changes,
+    // or if you encounter build errors in this file, go to the Project Designer
+    // (go to Project Properties or double-click the My Project node in
+    // Solution Explorer), and make changes on the Application tab.
+    [global::System.ComponentModel.EditorBrowsableAttribute(global::System.ComponentModel.EditorBrowsableState.Never)]
+    [global::System.CodeDom.Compiler.GeneratedCodeAttribute("MyTemplate", "8.0.0.0")]
+    internal class MyApplication : global::Microsoft.VisualBasic.ApplicationServices.ApplicationBase {
+        public MyApplication() {
+        }
+    }
+}
