@@ -11,6 +11,10 @@ namespace Examples {
             switch (args.Length > 0 ? args[0] : "") {
                 case "validate":
                     return ValidateCommand.Run(rest);
+                case "systran":
+                    return SystranCommand.Run(rest);
+                case "promt":
+                    return PromtCommand.Run(rest);
                 default:
                     Console.Error.WriteLine("usage: Examples.exe validate|tm|promt|systran ...");
                     return 2;

@@ -81,6 +81,9 @@ namespace Dranoto.DejaVuX2.MachineTranslation.PROMTWebService
         {
             XmlDocument document = new XmlDocument();
             XmlElement element = document.CreateElement("DictionaryEntry", "http://Promt.Pits.Translator/Services/");
+            // The items have lost the envelope's namespace declarations that their xsi:type values refer to.
+            element.SetAttribute("xmlns:xsi", "http://www.w3.org/2001/XMLSchema-instance");
+            element.SetAttribute("xmlns:xsd", "http://www.w3.org/2001/XMLSchema");
             foreach (XmlNode node in nodes)
             {
                 XmlAttribute attribute = node as XmlAttribute;
