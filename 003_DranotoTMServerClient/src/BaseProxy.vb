@@ -179,9 +179,9 @@ Public MustInherit Class BaseProxy
             ' An unconfigured proxy throws here instead of returning False, so test IsConfigured
             ' first when a plain answer is needed.
             If Me.IsConfigured Then
-                ' True whenever CanRead is among the allowed operations, also when CanWrite is
+                ' True whenever Read is among the allowed operations, also when Write is
                 ' allowed as well.
-                Return (((Me.Configuration.AllowedOperations And ProxyOperations.CanRead) = ProxyOperations.CanRead))
+                Return (((Me.Configuration.AllowedOperations And ProxyOperations.Read) = ProxyOperations.Read))
             Else
                 Throw New ProxyConfigurationException(ExHandler.GetString("ProxyMustBeConfigured"))
             End If
@@ -196,9 +196,9 @@ Public MustInherit Class BaseProxy
     Public ReadOnly Property IsForWriting() As Boolean Implements Dranoto.TMServer.Client.IClientProxy.IsForWriting
         Get
             If Me.IsConfigured Then
-                ' True whenever CanWrite is among the allowed operations, also when CanRead is
+                ' True whenever Write is among the allowed operations, also when Read is
                 ' allowed as well.
-                Return (((Me.Configuration.AllowedOperations And ProxyOperations.CanWrite) = ProxyOperations.CanWrite))
+                Return (((Me.Configuration.AllowedOperations And ProxyOperations.Write) = ProxyOperations.Write))
             Else
                 Throw New ProxyConfigurationException(ExHandler.GetString("ProxyMustBeConfigured"))
             End If

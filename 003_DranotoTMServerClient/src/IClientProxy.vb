@@ -35,6 +35,15 @@ Public Interface IClientProxy
     Sub Configure(ByVal MyConfiguration As ProxyConfiguration)
     Sub Dispose()
     Function GetHashCode() As Integer
+    ReadOnly Property Id() As String
+    ReadOnly Property Configuration() As ProxyConfiguration
+    ReadOnly Property IsConfigured() As Boolean
+    ReadOnly Property IsForReading() As Boolean
+    ReadOnly Property IsForWriting() As Boolean
+    ReadOnly Property IsInAsyncCall() As Boolean
+
+    Event Progress As ProgressEventHandler
+    Event Completed As CompletedEventHandler
 
     Delegate Sub CompletedEventHandler(ByVal sender As Object, ByVal e As EventArgs)
     Delegate Sub ProgressEventHandler(ByVal sender As Object, ByVal e As ProgressEventArgs)

@@ -7,6 +7,7 @@ Public Enum ProxyOperations
     None = 0
     Read = 1
     Write = 2
+    Test = 4
 End Enum
 
 <Guid("87171116-AD06-440a-8C3E-29102E2658B6")> _

@@ -326,7 +326,7 @@ Imports System.Xml
             Try
                 ResponseEnvelope = MyBase.SendRequestResponse(SoapAction, RequestEnvelope)
             Catch ex As Exception
-                Dim sMsg As String = ex.Message
+                Throw
             End Try
             Result = ResponseEnvelope.GetBodyObject(ResultType)
         Else
@@ -763,7 +763,7 @@ Imports System.Xml
 
 #Region "IClientProxy Status/Configuration properties"
 
-    Public Property IsInAsyncCall() As Boolean
+    Public Property IsInAsyncCall() As Boolean Implements IClientProxy.IsInAsyncCall
         Get
             Return m_IsInAsyncCall
         End Get

@@ -67,8 +67,7 @@ Public Class Lemma
             Me.m_IsSource = Value
         End Set
     End Property
-    <XmlAttributeAttribute(), _
-     XmlIgnoreAttribute()> _
+    <XmlAttributeAttribute()> _
     Public Property Lemma() As String
         Get
             Return Me.m_Lemma

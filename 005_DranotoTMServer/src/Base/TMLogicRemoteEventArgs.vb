@@ -22,7 +22,7 @@ Namespace Base
 
 #Region "Properties"
 
-        <XmlElement(ElementName:="eventType", IsNullable:=True)>
+        <XmlElement(ElementName:="eventType", IsNullable:=False)>
         Public Property EventType() As TMLogicEventType
             Get
                 Return m_EventType

@@ -7,6 +7,9 @@ Namespace Design
     <Guid("B965DEA7-4F6B-4bc4-AE71-28099561B771")> _
     <InterfaceType(ComInterfaceType.InterfaceIsDual)> _
     Public Interface IScanInfo
+        Inherits IInfo
+
+        <DispId(5)> Property SrcSentence() As String
 
         ''' <summary>
         ''' The DispIds here are not contiguous, so give a new member a number not already used

@@ -1,0 +1,9 @@
+Namespace Base
+    ''' <summary>
+    ''' The kind of work a ProjectPackageTask stands for.
+    ''' </summary>
+    Public Enum TaskType
+        Translation = 0
+        Review = 1
+    End Enum
+End Namespace
