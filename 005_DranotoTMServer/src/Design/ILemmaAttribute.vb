@@ -1,5 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports Dranoto.TMServer.Base
 
 Namespace Design
 
