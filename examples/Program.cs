@@ -13,6 +13,8 @@ namespace Examples {
                     return ValidateCommand.Run(rest);
                 case "systran":
                     return SystranCommand.Run(rest);
+                case "tm":
+                    return TmCommand.Run(rest);
                 case "promt":
                     return PromtCommand.Run(rest);
                 default:
