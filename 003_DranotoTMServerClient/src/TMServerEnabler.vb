@@ -471,6 +471,8 @@ Public Class TMServerEnabler
 
 		' Perform the request for each of the configured proxies.
 		If Me.m_Proxies.Count > 0 Then
+			' The callbacks lock m_Proxies too, so none runs before the results array exists.
+			SyncLock Me.m_Proxies
 			' Configuration failures are skipped, and any other exception is rethrown. Calls
 			' already started before the rethrow keep running and still complete through the
 			' callback.
@@ -500,6 +502,7 @@ Public Class TMServerEnabler
 			' Initialize the m_AddTranslationPairResults object.
 
 			m_AddTranslationPairResults = New MemoryResult(MassAddResult - 1) {}
+			End SyncLock
 		End If
 
 		' Return the number of active calls.
@@ -2150,9 +2153,9 @@ Public Class TMServerEnabler
 	' *********************************************************************************************************************************
 	Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
 		If disposing Then
-			' NOTE: 1/31/05 - We no longer support dot net 1.1, so we can now iterate through the values.
+			' The values are copied first, because each proxy is removed from the dictionary inside the loop.
 
-			For Each Proxy As IClientProxy In m_Proxies.Values
+			For Each Proxy As IClientProxy In New ArrayList(m_Proxies.Values)
 				m_Proxies.Remove(m_Proxies.Key(Proxy))
 
 				' Each proxy is removed from the dictionary before it is disposed.
