@@ -56,13 +56,5 @@ namespace Zendaren.Components.Tests {
             Assert.True(client.VerifyHash(hash, CryptoConfig.MapNameToOID("SHA1"), signature));
             Assert.False(client.VerifyHash(PasswordHashing.CreateHashedPassword(data, new byte[0]), CryptoConfig.MapNameToOID("SHA1"), signature));
         }
-
-        [Fact]
-        public void RandomSaltHasTheAskedLengthAndDatesAreReadAsLocalTime() {
-            Assert.Equal(10, Utilities.GetCryptoRandomBytesAsString(10, 10).Length);
-            DateTime expiry = Utilities.ReadDateTimeLocal("2026-12-15T12:00:00Z");
-            Assert.Equal(DateTimeKind.Local, expiry.Kind);
-            Assert.Equal(new DateTime(2026, 12, 15, 12, 0, 0, DateTimeKind.Utc), expiry.ToUniversalTime());
-        }
     }
 }

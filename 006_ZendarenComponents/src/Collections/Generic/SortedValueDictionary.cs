@@ -11,14 +11,6 @@ namespace Zendaren.Components.Collections.Generic {
             items.Add(key, value);
         }
 
-        public TValue this[TKey key] {
-            get { return items[key]; }
-        }
-
-        public int Count {
-            get { return items.Count; }
-        }
-
         public IEnumerator<KeyValuePair<TKey, TValue>> GetEnumerator() {
             return items.OrderBy(item => item.Value, Comparer<TValue>.Default).GetEnumerator();
         }
