@@ -8,7 +8,7 @@ using Dranoto.TMServer.Design;
 namespace Examples {
     /// <summary>
     /// tm URL USER PASSWORD [TOKEN-ISSUER-URL]: does a COM caller's part with TMServerEnabler and runs
-    /// jobs 3 to 10 against a TM server. URL is the server's base (http://host:port/TEAMserver,
+    /// its calls against a TM server. URL is the server's base (http://host:port/TEAMserver,
     /// soap.tcp://host:port/TEAMserver, whose token comes from TOKEN-ISSUER-URL) or tcp://host:port/TMServer.
     /// </summary>
     internal static class TmCommand {
@@ -33,11 +33,11 @@ namespace Examples {
             TMServerEnabler tmse = new TMServerEnabler();
             tmse.Progress += percent => Console.WriteLine("  event Progress: " + percent + "%");
             try {
-                // Job 3: proxy management.
+                // Proxy management.
                 string id = tmse.CreateProxy(configuration);
                 Console.WriteLine("CreateProxy: " + id + ", IsProxyAlive: " + tmse.IsProxyAlive(id) + ", IsAlive: " + tmse.IsAlive());
 
-                // Job 4: translation memory.
+                // Translation memory.
                 MemoryResult added = tmse.AddTranslationPair(id, new TranslationPair { SrcLangID = 1033, TgtLangID = 1031, SrcSentence = "The file is open.", TgtSentence = "Die Datei ist offen.", Client = "ACME", PrjTitle = "Manual" });
                 Console.WriteLine("AddTranslationPair: " + added.OperationResult + ", translation id " + added.TranslationID);
                 ProjectTranslationPairs pairs = new ProjectTranslationPairs { PrjTitle = "Manual", Client = "ACME" };
@@ -47,7 +47,7 @@ namespace Examples {
                 Console.WriteLine("AddTranslationPairs: " + (tmse.AddTranslationPairs(id, pairs) != null ? "done" : "no result"));
                 Console.WriteLine("UpdateSentence: " + tmse.UpdateSentence(id, new SentenceInfo { TranslationID = added.TranslationID, LangID = 1031, NewSentence = "Die Datei ist geöffnet." }).OperationResult);
 
-                // Job 5: retrieval.
+                // Retrieval.
                 ScanInfo scan = new ScanInfo { SrcLangID = 1033, TgtLangID = 1031, SrcSentence = "The file is closed.", MinScore = 50 };
                 foreach (ScanMatch match in tmse.Scan(id, scan).Matches) {
                     Console.WriteLine("Scan: " + match.Score + " '" + match.SrcFound + "' -> '" + match.TgtProposed + "'");
@@ -59,7 +59,7 @@ namespace Examples {
                 Console.WriteLine("BatchLookup: " + string.Join(", ", tmse.BatchLookup(id, new BatchLookupInfo { LookupInfos = new ILookupInfo[] { lookup } }).LookupResults.Select(r => r.Count + " matches")));
                 Console.WriteLine("AutoSearch: " + (tmse.AutoSearch(id, new AutoSearchInfo()) != null ? "answered" : "no result"));
 
-                // Job 6: terminology.
+                // Terminology.
                 TerminologyResult term = tmse.AddTerminology(id, new TerminologyPair {
                     SrcLemma = new Lemma { Lemma = "file", PrimaryLang = PrimaryLangID.English, SubLang = SubLangID.Default },
                     TgtLemma = new Lemma { Lemma = "Datei", PrimaryLang = PrimaryLangID.German, SubLang = SubLangID.Default } });
@@ -69,18 +69,18 @@ namespace Examples {
                 Console.WriteLine("GetTerminologyAttributeTypes: " + tmse.GetTerminologyAttributeTypes(id, true).Count() + " types");
                 Console.WriteLine("DeleteSentence: " + tmse.DeleteSentence(id, new SentenceInfo { TranslationID = added.TranslationID, LangID = 1033 }).OperationResult);
 
-                // Job 7: server facts.
+                // Server facts.
                 Console.WriteLine("GetAvailableLanguages: " + string.Join(", ", tmse.GetAvailableLanguages(id, false).Select(l => l.LangID + " " + l.DisplayName)));
                 Console.WriteLine("GetScoringValues: alternate lookup score " + tmse.GetScoringValues(id).AlternateLookupScore);
 
-                // Job 8: projects.
+                // Projects.
                 Console.WriteLine("UpdateProject: " + tmse.UpdateProject(id, new ProjectInfo { Project = new Project(0, "Manual"), ProjectAction = ProjectInfoActions.Add }).OperationResult);
                 Console.WriteLine("UpdateProjectPackage: " + tmse.UpdateProjectPackage(id, new ProjectPackageInfo { Package = new ProjectPackage { PrjID = 1, PackageTitle = "Package 1" }, PackageAction = ProjectInfoActions.Add }).OperationResult);
 
-                // Job 9: the floating licence, which the server refuses.
+                // The floating licence, which the server refuses.
                 Console.WriteLine("RequestFloatingLicense: granted " + tmse.RequestFloatingLicense(id, new FloatingLicenseInfo { MachineCode = Environment.MachineName }).CanRequestFloatingLicense);
 
-                // Job 10: a Begin call fans out to every proxy and raises its events.
+                // A Begin call fans out to every proxy and raises its events.
                 ManualResetEvent completed = new ManualResetEvent(false);
                 tmse.ScanCompleted += results => Console.WriteLine("  event ScanCompleted: " + results.Count + " matches");
                 tmse.Completed += () => { Console.WriteLine("  event Completed"); completed.Set(); };

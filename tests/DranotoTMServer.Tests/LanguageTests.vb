@@ -2,7 +2,7 @@ Imports Dranoto.TMServer.Base
 Imports Xunit
 
 ''' <summary>
-''' Job 13: language ids, number separators and word lengths by language.
+''' Language ids, number separators and word lengths by language.
 ''' </summary>
 Public Class LanguageTests
 

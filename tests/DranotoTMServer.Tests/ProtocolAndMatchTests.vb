@@ -3,7 +3,7 @@ Imports Dranoto.TMServer.Base
 Imports Xunit
 
 ''' <summary>
-''' Job 15: protocol from a URI, user roles and permissions, match ordering.
+''' Protocol from a URI, user roles and permissions, match ordering.
 ''' </summary>
 Public Class ProtocolAndMatchTests
 

@@ -2,7 +2,7 @@ Imports Dranoto.TMServer.Selection
 Imports Xunit
 
 ''' <summary>
-''' Job 14: selection criteria and groups of them.
+''' Selection criteria and groups of them.
 ''' </summary>
 Public Class SelectionTests
 

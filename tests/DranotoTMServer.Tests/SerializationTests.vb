@@ -5,7 +5,7 @@ Imports Dranoto.TMServer.Base
 Imports Xunit
 
 ''' <summary>
-''' Job 12: the exchange types as SOAP carries them (XmlSerializer) and as .NET Remoting carries
+''' The exchange types as SOAP carries them (XmlSerializer) and as .NET Remoting carries
 ''' them (binary serialization).
 ''' </summary>
 Public Class SerializationTests

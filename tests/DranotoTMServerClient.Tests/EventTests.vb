@@ -3,7 +3,7 @@ Imports System.Net.Sockets
 Imports Dranoto.TMServer.Design
 
 ''' <summary>
-''' Job 11: with ReceiveEvents, the server's progress reaches TMServerEnabler's Progress and
+''' With ReceiveEvents, the server's progress reaches TMServerEnabler's Progress and
 ''' Completed through the event receiver on the port of the config section (App.config), or on
 ''' the next port when that one is taken.
 ''' </summary>

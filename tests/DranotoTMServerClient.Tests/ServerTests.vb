@@ -4,7 +4,8 @@ Imports System.Threading
 Imports Dranoto.TMServer.Design
 
 ''' <summary>
-''' Jobs 3 to 10 through TMServerEnabler, as a COM caller uses it, against the stand-in TM server
+''' Proxies, translation memory, retrieval, terminology, server facts, projects, the floating
+''' licence and Begin calls through TMServerEnabler, as a COM caller uses it, against the stand-in TM server
 ''' over SOAP/HTTP and over .NET Remoting (tcp://); the translation memory also over soap.tcp.
 ''' </summary>
 <Collection("TMServer")>
