@@ -1,5 +1,5 @@
-// Stands in for WSE 3.0 (Microsoft.Web.Services3): the addressing types part 003 uses
-// (EndpointReference, Action) and the addressing part of a message's context.
+// Stands in for WSE 3.0 (Microsoft.Web.Services3): the addressing types that part 003 and the
+// stand-in TM server use (EndpointReference, Action) and the addressing part of a message's context.
 using System;
 
 namespace Microsoft.Web.Services3.Addressing
@@ -49,11 +49,6 @@ namespace Microsoft.Web.Services3.Addressing
         }
 
         public string Value { get; private set; }
-
-        public override string ToString()
-        {
-            return Value;
-        }
     }
 
     /// <summary>The addressing headers of a message: its action and the address it was sent to.</summary>

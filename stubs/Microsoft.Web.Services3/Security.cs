@@ -87,15 +87,11 @@ namespace Microsoft.Web.Services3.Security.Tokens
 
 namespace Microsoft.Web.Services3.Design
 {
-    /// <summary>The service a token is meant for.</summary>
+    /// <summary>The service a token is meant for (set by part 003, read by nothing here).</summary>
     public class AppliesTo
     {
         public AppliesTo(Uri address)
         {
-            if (address == null) throw new ArgumentNullException("address");
-            Address = address;
         }
-
-        public Uri Address { get; private set; }
     }
 }

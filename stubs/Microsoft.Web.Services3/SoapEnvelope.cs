@@ -1,9 +1,9 @@
 // Stands in for WSE 3.0 (Microsoft.Web.Services3): SoapEnvelope, a SOAP 1.1 envelope held as an
-// XmlDocument, with its body object read and written through XmlSerializer and its context
+// XmlDocument for part 003 and the stand-in TM server, with its body object read and written through XmlSerializer and its context
 // (addressing action, security tokens and markers) kept apart from the XML until it is sent.
 //
 // Wire format of the header, written just before a message is sent and read back when a
-// message is loaded (Load / LoadXml), so both client and server see the same Context:
+// message is received, so both client and server see the same Action, To and tokens:
 //   <soap:Header>   soap = http://schemas.xmlsoap.org/soap/envelope/
 //     <wsa:Action>action</wsa:Action>          wsa = http://schemas.xmlsoap.org/ws/2004/08/addressing
 //     <wsa:To>destination address</wsa:To>
@@ -12,8 +12,8 @@
 //         <wsc:Identifier>token identifier</wsc:Identifier>
 //         <wsu:Expires>UTC xs:dateTime</wsu:Expires>   wsu = http://docs.oasis-open.org/wss/2004/01/oasis-200401-wss-wssecurity-utility-1.0.xsd
 //       </wsc:SecurityContextToken>
-//       <xenc:EncryptedData><wsc:Identifier>token identifier</wsc:Identifier></xenc:EncryptedData>   xenc = http://www.w3.org/2001/04/xmlenc#  (marker only)
-//       <ds:Signature><wsc:Identifier>token identifier</wsc:Identifier></ds:Signature>             ds = http://www.w3.org/2000/09/xmldsig#  (marker only)
+//       <xenc:EncryptedData><wsc:Identifier>token identifier</wsc:Identifier></xenc:EncryptedData>   xenc = http://www.w3.org/2001/04/xmlenc#  (marker only, not read back)
+//       <ds:Signature><wsc:Identifier>token identifier</wsc:Identifier></ds:Signature>             ds = http://www.w3.org/2000/09/xmldsig#  (marker only, not read back)
 //     </wsse:Security>
 //     ... any other header elements the caller added (kept as they are) ...
 //   </soap:Header>
@@ -55,8 +55,6 @@ namespace Microsoft.Web.Services3
                 return _context;
             }
         }
-
-        public XmlElement Envelope { get { return DocumentElement; } }
 
         /// <summary>The soap:Header element, or null when the envelope has none (see CreateHeader).</summary>
         public XmlElement Header { get { return SoapChild("Header"); } }
@@ -114,30 +112,20 @@ namespace Microsoft.Web.Services3
         }
 
         /// <summary>An envelope holding a soap:Fault with the exception's message as faultstring
-        /// (faultcode soap:Server, or the Code of a SoapException). A client that receives it
-        /// throws a SoapException with that message.</summary>
+        /// (faultcode soap:Server). A client that receives it throws a SoapException with that message.</summary>
         public static SoapEnvelope CreateFault(Exception error)
         {
             if (error == null) throw new ArgumentNullException("error");
             var envelope = new SoapEnvelope();
             XmlElement fault = envelope.CreateElement(WireFormat.SoapPrefix, "Fault", WireFormat.SoapNs);
             XmlElement code = envelope.CreateElement("faultcode");
-            var soapError = error as SoapException;
-            string codeName = soapError != null && soapError.Code != null && !soapError.Code.IsEmpty ? soapError.Code.Name : "Server";
-            code.InnerText = WireFormat.SoapPrefix + ":" + codeName;
+            code.InnerText = WireFormat.SoapPrefix + ":Server";
             XmlElement text = envelope.CreateElement("faultstring");
             text.InnerText = error.Message;
             fault.AppendChild(code);
             fault.AppendChild(text);
             envelope.Body.AppendChild(fault);
             return envelope;
-        }
-
-        /// <summary>Loading an envelope (Load(Stream), LoadXml, ...) rebuilds Context from its header.</summary>
-        public override void Load(XmlReader reader)
-        {
-            base.Load(reader);
-            _context = null;
         }
 
         internal SoapException FaultToException()
@@ -318,18 +306,7 @@ namespace Microsoft.Web.Services3
                         token.LifeTime = new LifeTime(XmlConvert.ToDateTime(expires, XmlDateTimeSerializationMode.Utc));
                     security.Tokens.Add(token);
                 }
-                else if (node.NamespaceURI == XencNs && node.LocalName == "EncryptedData" && id != null)
-                    security.Elements.Add(new EncryptedData(FindToken(security, id)));
-                else if (node.NamespaceURI == DsNs && node.LocalName == "Signature" && id != null)
-                    security.Elements.Add(new MessageSignature(FindToken(security, id)));
             }
-        }
-
-        private static SecurityContextToken FindToken(SecurityHeader security, string id)
-        {
-            foreach (SecurityContextToken token in security.Tokens)
-                if (token.Identifier == id) return token;
-            return new SecurityContextToken(id);
         }
 
         private static string ChildText(XmlNode parent, string localName, string ns)

@@ -17,7 +17,7 @@ namespace SystranServer
     public class SystranService
     {
         public const string Namespace = "http://www.systransoft.com/soap/api/5.2";
-        public const int ErrLogin = 1, ErrLanguagePair = 2, ErrRequest = 3;
+        public const int ErrLogin = 1, ErrLanguagePair = 2;
 
         readonly Dictionary<string, string> users = new Dictionary<string, string>();
         readonly string lps;
@@ -30,7 +30,7 @@ namespace SystranServer
 
         public SystranService(IDictionary<string, string> settings)
         {
-            Url = "http://localhost:" + int.Parse(Setting(settings, "port", "18720"), CultureInfo.InvariantCulture) + "/";
+            Url = "http://localhost:" + int.Parse(settings["port"], CultureInfo.InvariantCulture) + "/";
             foreach (string user in Setting(settings, "users", "").Split(new[] { ';' }, StringSplitOptions.RemoveEmptyEntries))
             {
                 int colon = user.IndexOf(':');
@@ -162,10 +162,7 @@ namespace SystranServer
         {
             string output;
             lock (requests)
-            {
-                if (requestid == null || !requests.TryGetValue(requestid, out output))
-                    return Answer("status", "100", "error", "Unknown request: " + requestid, "errno", ErrRequest.ToString(CultureInfo.InvariantCulture));
-            }
+                output = requests[requestid];
             return Answer("status", "100", "output_text", output);
         }
 

@@ -1,6 +1,5 @@
 // Stands in for the TM server (TEAMserver): the console program. It reads the settings, starts the
-// listeners on loopback, prints them, and runs until Ctrl+C or --RunSeconds=n have passed. It does
-// not read stdin, so it keeps running in the background (mono TMServer.exe &).
+// listeners on loopback, prints them, and runs until Ctrl+C. It does not read stdin, so it keeps running in the background (mono TMServer.exe &).
 using System;
 using System.Threading;
 
@@ -33,14 +32,7 @@ namespace TMServer
                 Console.WriteLine("  " + address);
             }
             Console.Out.Flush();
-            if (settings.RunSeconds > 0)
-            {
-                stop.WaitOne(TimeSpan.FromSeconds(settings.RunSeconds));
-            }
-            else
-            {
-                stop.WaitOne();
-            }
+            stop.WaitOne();
             server.Stop();
             Console.WriteLine("TM server stand-in stopped.");
             return 0;

@@ -11,7 +11,7 @@ using System.Runtime.Remoting.Channels.Tcp;
 
 namespace TMServer
 {
-    public sealed partial class Server : IDisposable
+    public sealed class Server
     {
         private const string ChannelName = "TMServerStandInChannel";
         private static readonly object gate = new object();
@@ -19,6 +19,7 @@ namespace TMServer
 
         private TcpChannel channel;
         private BinaryTcpServiceFactory factory;
+        private SoapHost soapHost;
 
         private Server(Settings settings)
         {
@@ -58,7 +59,7 @@ namespace TMServer
                 try
                 {
                     server.StartRemoting();
-                    server.StartOtherHosts();
+                    server.StartSoap();
                 }
                 catch
                 {
@@ -82,11 +83,6 @@ namespace TMServer
             }
         }
 
-        public void Dispose()
-        {
-            Stop();
-        }
-
         /// <summary>A port that is free on loopback right now.</summary>
         public static int FreePort()
         {
@@ -107,11 +103,14 @@ namespace TMServer
             return Settings.GetInt(key);
         }
 
-        // The other listeners (HTTP token issuer and SOAP service, soap.tcp, events): implemented in
-        // Server.Soap.cs (SoapHost.Start(Settings, Engine), its addresses added to Addresses).
-        // StopOtherHosts must cope with a partly started state.
-        partial void StartOtherHosts();
-        partial void StopOtherHosts();
+        /// <summary>The HTTP and soap.tcp listeners: token issuer, SOAP service and its events.</summary>
+        private void StartSoap()
+        {
+            ResolvePort(Settings.HttpPortKey);
+            ResolvePort(Settings.SoapTcpPortKey);
+            soapHost = SoapHost.Start(Settings, Engine);
+            Addresses.AddRange(soapHost.Addresses);
+        }
 
         private void StartRemoting()
         {
@@ -130,7 +129,11 @@ namespace TMServer
 
         private void StopAll()
         {
-            StopOtherHosts();
+            if (soapHost != null)
+            {
+                soapHost.Stop();
+                soapHost = null;
+            }
             if (factory != null)
             {
                 RemotingServices.Disconnect(factory);

@@ -1,6 +1,6 @@
-// Stands in for the TM server (TEAMserver): the stand-in's settings, from App.config's appSettings,
-// each overridable on the command line as --Key=value (keys match without regard to case and to
-// dashes, so --run-seconds=5 sets RunSeconds).
+// Stands in for the TM server (TEAMserver): the stand-in's settings, from the appSettings of its
+// App.config (TMServer.exe.config beside TMServer.exe, also when a test runs the server in its own
+// process), each overridable on the command line as --Key=value (keys match without regard to case).
 using System;
 using System.Collections.Generic;
 using System.Configuration;
@@ -21,33 +21,22 @@ namespace TMServer
         public const string BasePathKey = "BasePath";
         public const string SoapTcpPortKey = "SoapTcpPort";
         public const string TokenLifetimeSecondsKey = "TokenLifetimeSeconds";
-        public const string RunSecondsKey = "RunSeconds";
 
-        private readonly Dictionary<string, string> values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase)
-        {
-            { UsersKey, "Admin:admin" },
-            { LanguagesKey, "1033;1031;1036;3082" },
-            { TerminologyAttributeTypesKey, "pos:Part of speech:Enumerated:noun|verb|adjective;gender:Gender:Enumerated:masculine|feminine|neuter;note:Note:String" },
-            { RemotingPortKey, "1846" },
-            { HttpPortKey, "18780" },
-            { BasePathKey, "/TEAMserver" },
-            { SoapTcpPortKey, "18781" },
-            { TokenLifetimeSecondsKey, "28800" },
-            { RunSecondsKey, "0" },
-        };
+        private readonly Dictionary<string, string> values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
 
-        /// <summary>The defaults above, without App.config or command line (for tests).</summary>
-        public Settings()
+        private Settings()
         {
         }
 
-        /// <summary>Defaults, then the process's appSettings, then the --Key=value options of args.</summary>
+        /// <summary>The appSettings of TMServer.exe.config, then the --Key=value options of args.</summary>
         public static Settings Load(string[] args)
         {
             Settings settings = new Settings();
-            foreach (string key in ConfigurationManager.AppSettings.AllKeys)
+            KeyValueConfigurationCollection appSettings =
+                ConfigurationManager.OpenExeConfiguration(typeof(Settings).Assembly.Location).AppSettings.Settings;
+            foreach (string key in appSettings.AllKeys)
             {
-                settings.Set(key, ConfigurationManager.AppSettings[key]);
+                settings.Set(key, appSettings[key].Value);
             }
             foreach (string arg in args ?? new string[0])
             {
@@ -56,7 +45,7 @@ namespace TMServer
                 {
                     throw new ArgumentException("Options take the form --Key=value: " + arg);
                 }
-                settings.Set(arg.Substring(2, equals - 2).Replace("-", ""), arg.Substring(equals + 1));
+                settings.Set(arg.Substring(2, equals - 2), arg.Substring(equals + 1));
             }
             return settings;
         }
@@ -82,7 +71,6 @@ namespace TMServer
         public int HttpPort { get { return GetInt(HttpPortKey); } }
         public int SoapTcpPort { get { return GetInt(SoapTcpPortKey); } }
         public int TokenLifetimeSeconds { get { return GetInt(TokenLifetimeSecondsKey); } }
-        public int RunSeconds { get { return GetInt(RunSecondsKey); } }
 
         /// <summary>The base path of the HTTP and soap.tcp services, with a leading and no trailing slash.</summary>
         public string BasePath { get { return "/" + (Get(BasePathKey) ?? "").Trim('/'); } }

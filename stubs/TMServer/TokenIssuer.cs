@@ -18,11 +18,10 @@ using Zendaren.Components.Security;
 
 namespace TMServer
 {
-    /// <summary>A token the issuer handed out: its identifier, its user and when it expires (UTC).</summary>
+    /// <summary>A token the issuer handed out: its identifier and when it expires (UTC).</summary>
     public sealed class IssuedToken
     {
         public string Identifier { get; set; }
-        public string User { get; set; }
         public DateTime ExpiresUtc { get; set; }
     }
 
@@ -32,14 +31,13 @@ namespace TMServer
         private readonly object sync = new object();
         private readonly Dictionary<string, IssuedToken> tokens = new Dictionary<string, IssuedToken>(StringComparer.Ordinal);
 
-        public IssuedToken Issue(string user, TimeSpan lifetime)
+        public IssuedToken Issue(TimeSpan lifetime)
         {
             // Whole seconds: the expiry goes on the wire as text and must read back the same.
             DateTime now = DateTime.UtcNow;
             IssuedToken token = new IssuedToken
             {
                 Identifier = "urn:uuid:" + Guid.NewGuid().ToString("D"),
-                User = user,
                 ExpiresUtc = new DateTime(now.Ticks - now.Ticks % TimeSpan.TicksPerSecond, DateTimeKind.Utc) + lifetime,
             };
             lock (sync)
@@ -148,7 +146,7 @@ namespace TMServer
                 throw new UnauthorizedAccessException(IncorrectCredentials);
             }
 
-            IssuedToken token = tokens.Issue(user, TimeSpan.FromSeconds(settings.TokenLifetimeSeconds));
+            IssuedToken token = tokens.Issue(TimeSpan.FromSeconds(settings.TokenLifetimeSeconds));
             string expiry = XmlConvert.ToString(token.ExpiresUtc, XmlDateTimeSerializationMode.Utc);
             byte[] hash = PasswordHashing.CreateHashedPassword(
                 Encoding.UTF8.GetBytes(token.Identifier + expiry + Convert.ToBase64String(aesKey)), new byte[0]);

@@ -9,10 +9,7 @@ namespace CheckConnectivity.Tests {
         public readonly TMServer.Server Server;
 
         public ServerFixture() {
-            TMServer.Settings settings = new TMServer.Settings();
-            settings.Set(TMServer.Settings.HttpPortKey, "0");
-            settings.Set(TMServer.Settings.SoapTcpPortKey, "0");
-            Server = TMServer.Server.Start(settings);
+            Server = TMServer.Server.Start(TMServer.Settings.Load(new[] { "--HttpPort=0", "--SoapTcpPort=0" }));
         }
 
         public string HttpUrl {
