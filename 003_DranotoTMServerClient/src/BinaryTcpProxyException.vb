@@ -7,10 +7,6 @@
 Public Class BinaryTcpProxyException
     Inherits ApplicationException
 
-    Public Sub New()
-
-    End Sub
-
     Public Sub New(ByVal Message As String)
         MyBase.New(Message)
     End Sub

@@ -1,7 +1,7 @@
 Imports System.Xml
 
 ''' <summary>
-''' The rules TMServerEnabler's jobs rest on that need no server: which configurations are valid,
+''' The rules TMServerEnabler's calls rest on that need no server: which configurations are valid,
 ''' how configurations compare, the proxy dictionary, the resources and the config section.
 ''' </summary>
 Public Class ConfigurationTests

@@ -160,14 +160,5 @@ Public Class BaseTranslationPair
 
 #End Region
 
-    ''' <summary>
-    ''' The lines ProjectTranslationPairs.ToString prints for each pair.
-    ''' </summary>
-    Public Overrides Function ToString() As String
-        Return "TranslationID: " & Me.TranslationID.ToString() & Environment.NewLine & _
-            "Src (" & Me.SrcLangID.ToString() & "): " & Me.SrcSentence & Environment.NewLine & _
-            "Tgt (" & Me.TgtLangID.ToString() & "): " & Me.TgtSentence
-    End Function
-
 End Class 'BaseTranslationPair
 End Namespace

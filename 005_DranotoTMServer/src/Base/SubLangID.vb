@@ -2,8 +2,7 @@ Namespace Base
 
 ''' <summary>
 ''' The sub-language part of a Windows language identifier (the 6 bits above the primary language),
-''' stored as Short like PrimaryLangID. Only the values that mean the same for every language are
-''' named here.
+''' stored as Short like PrimaryLangID. Only the values that the code names are named here.
 ''' </summary>
 Public Enum SubLangID As Short
 
@@ -11,10 +10,6 @@ Public Enum SubLangID As Short
     ' Default - the default sub-language of the primary language
     Neutral = &H0
     [Default] = &H1
-    SysDefault = &H2
-    CustomDefault = &H3
-    CustomUnspecified = &H4
-    UICustomDefault = &H5
 
 End Enum
 

@@ -4,6 +4,5 @@ Namespace Base
     ''' </summary>
     Public Enum TaskType
         Translation = 0
-        Review = 1
     End Enum
 End Namespace
