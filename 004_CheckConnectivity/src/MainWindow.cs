@@ -50,9 +50,17 @@ namespace CheckConnectivity
             // An empty address makes the button do nothing.
             if (UrlText.Text.Length != 0)
             {
-                // Throws UriFormatException for a malformed address; this line is outside the try
-                // block, so that error is not shown in a message box.
-                Uri serviceUri = new Uri(UrlText.Text);
+                // A malformed address is shown in a message box, like the other errors.
+                Uri serviceUri;
+                try
+                {
+                    serviceUri = new Uri(UrlText.Text);
+                }
+                catch (UriFormatException ex)
+                {
+                    MessageBox.Show(ex.ToString());
+                    return;
+                }
                 Dranoto.TMServer.Client.ProxyConfiguration configuration =
                     new Dranoto.TMServer.Client.ProxyConfiguration();
                 if (serviceUri.Scheme == "tcp") 

@@ -87,6 +87,11 @@ namespace CheckConnectivity.Tests {
         }
 
         [Fact]
+        public void MalformedUrlShowsTheErrorText() {
+            Assert.Contains("UriFormatException", ClickTest("localhost TEAMserver", "Admin", "admin"));
+        }
+
+        [Fact]
         public void StoppedServerShowsTheErrorText() {
             string shown = ClickTest("http://localhost:" + TMServer.Server.FreePort() + "/TEAMserver/", "Admin", "admin");
             Assert.Contains("Exception", shown);
