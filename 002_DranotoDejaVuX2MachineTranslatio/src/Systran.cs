@@ -79,6 +79,8 @@ namespace Dranoto.DejaVuX2.MachineTranslation
 			};
 			try
 			{
+				error = null;
+				errno = 0;
 				// A new client is built on every call, so a changed Url applies to the next
 				// request.
 				wsc = new SystranWebService.SystranTranslationWebServiceClient(new BasicHttpBinding(), new EndpointAddress(url));
@@ -215,17 +217,20 @@ namespace Dranoto.DejaVuX2.MachineTranslation
 
 				string status = null;
 				string requestid = null;
+				bool failed = false;
 				foreach (var o in resp.option)
 				{
 					if (o.name == "status")
 						status = o.value;
 					else if (o.name == "requestid")
 						requestid = o.value;
+					else if (o.name == "error")
+						failed = true;
 				}
-				// Polls every two seconds on the calling thread until status is exactly "100". If
-				// the first reply already has it, no poll is sent. Each poll carries only the
-				// request id, without login options.
-				while (status == null || status != "100")
+				// Polls every two seconds on the calling thread until status is exactly "100" or
+				// the service reports an error. If the first reply already has either, no poll is
+				// sent. Each poll carries only the request id, without login options.
+				while ((status == null || status != "100") && !failed)
 				{
 					Thread.Sleep(TimeSpan.FromSeconds(2));
 
@@ -240,6 +245,8 @@ namespace Dranoto.DejaVuX2.MachineTranslation
 					{
 						if (o.name == "status")
 							status = o.value;
+						else if (o.name == "error")
+							failed = true;
 					}
 				}
 
