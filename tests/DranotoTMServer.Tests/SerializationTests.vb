@@ -122,6 +122,15 @@ Public Class SerializationTests
     End Sub
 
     <Fact>
+    Public Sub TerminologyRelationRoundTrips()
+        Dim relation As New TerminologyRelation With {.RelationID = 2, .SrcLemmaID = 3, .TgtLemmaID = 4, .DateStamp = #1/2/2020#, .UserNick = "ann", .PermissionLevel = 5}
+        Dim copy As TerminologyRelation = XmlRoundTrip(relation)
+        Assert.Equal({2, 3, 4, 5}, {copy.RelationID, copy.SrcLemmaID, copy.TgtLemmaID, copy.PermissionLevel})
+        Assert.Equal(#1/2/2020#, copy.DateStamp)
+        Assert.Equal("ann", copy.UserNick)
+    End Sub
+
+    <Fact>
     Public Sub ProjectTranslationPairsCarryTheirInterfaceTypedPairs()
         Dim pairs As New ProjectTranslationPairs With {.Client = "ACME", .PrjID = 4}
         Dim first As New BaseTranslationPair With {.SrcSentence = "Hallo", .TgtSentence = "Hello", .SrcLangID = 1031, .TgtLangID = 1033}

@@ -28,13 +28,13 @@ Public Class File
 
     ''' <summary>
     ''' Only an object whose runtime type is exactly File can be equal, so a subclass instance never
-    ''' is. The decision is made by comparing GetHashCode results.
+    ''' is. PrjID, FileID and FileName must all match.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim f As File
         If obj IsNot Nothing AndAlso obj.[GetType]() Is GetType(File) Then
             f = CType(obj, File)
-            If f.GetHashCode() = Me.GetHashCode() Then
+            If f.PrjID = Me.PrjID AndAlso f.FileID = Me.FileID AndAlso String.Equals(f.FileName, Me.FileName) Then
                 Return True
             End If
         End If

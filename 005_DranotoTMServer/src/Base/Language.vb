@@ -279,8 +279,8 @@ Public Class Language
     End Function
 
     ''' <summary>
-    ''' Equality is decided by hash code alone, and only for objects whose exact type is Language,
-    ''' so a subclass instance never compares equal. Any change to GetHashCode changes Equals too.
+    ''' LangID, NativeName and DisplayName must match, and only for objects whose exact type is
+    ''' Language, so a subclass instance never compares equal.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim Lang As Language
@@ -288,7 +288,8 @@ Public Class Language
 
         If Not obj Is Nothing AndAlso obj.GetType() Is GetType(Language) Then
             Lang = DirectCast(obj, Language)
-            If Lang.GetHashCode() = Me.GetHashCode() Then
+            If Lang.LangID = Me.LangID AndAlso String.Equals(Lang.NativeName, Me.NativeName) AndAlso _
+               String.Equals(Lang.DisplayName, Me.DisplayName) Then
                 Result = True
             End If
         End If

@@ -142,8 +142,8 @@ Public Class Lemma
 
 #Region "Overrides"
     ''' <summary>
-    ''' Equality is decided by hash code alone and requires the exact type Lemma. Attributes play no
-    ''' part, so lemmas that differ only in attributes compare equal.
+    ''' Equality compares the fields that GetHashCode uses and requires the exact type Lemma.
+    ''' Attributes play no part, so lemmas that differ only in attributes compare equal.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim Lemma As Lemma
@@ -151,7 +151,11 @@ Public Class Lemma
 
         If Not obj Is Nothing AndAlso obj.GetType() Is GetType(Lemma) Then
             Lemma = DirectCast(obj, Lemma)
-            If Lemma.GetHashCode() = Me.GetHashCode() Then
+            If Lemma.FileID = Me.FileID AndAlso Lemma.IsSource = Me.IsSource AndAlso _
+               Lemma.IsChecked = Me.IsChecked AndAlso Lemma.LangID = Me.LangID AndAlso _
+               Lemma.Id = Me.Id AndAlso Lemma.PrjID = Me.PrjID AndAlso _
+               String.Equals(Lemma.Lemma, Me.Lemma) AndAlso String.Equals(Lemma.PrjFilename, Me.PrjFilename) AndAlso _
+               String.Equals(Lemma.PrjTitle, Me.PrjTitle) Then
                 Result = True
             End If
         End If
@@ -184,8 +188,7 @@ Public Class Lemma
     End Function
 
     Public Overrides Function ToString() As String
-        ' Nothing strings concatenate as empty text. The trailing hash code is the value Equals
-        ' compares.
+        ' Nothing strings concatenate as empty text.
         Dim Result As String = "FileID: " & Me.FileID.ToString(System.Globalization.CultureInfo.InvariantCulture) & _
                                             " | IsSource: " & Me.IsSource.ToString & System.Environment.NewLine & _
                                             "IsChecked: " & Me.IsChecked.ToString & _

@@ -174,8 +174,8 @@ Public Class LemmaAttribute
 
 #Region "Overrides"
     ''' <summary>
-    ''' Equality compares hash codes only, so it also depends on Value's GetHashCode and the owning
-    ''' Lemma's.
+    ''' Equality compares the fields that GetHashCode uses, so it also depends on Value's Equals and
+    ''' the owning Lemma's.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim Attribute As LemmaAttribute
@@ -183,7 +183,9 @@ Public Class LemmaAttribute
 
         If Not obj Is Nothing AndAlso obj.GetType() Is GetType(LemmaAttribute) Then
             Attribute = DirectCast(obj, LemmaAttribute)
-            If Attribute.GetHashCode() = Me.GetHashCode() Then
+            If Attribute.AttributeID = Me.AttributeID AndAlso Attribute.AttributeTypeID = Me.AttributeTypeID AndAlso _
+               Attribute.CategoryID = Me.CategoryID AndAlso String.Equals(Attribute.AttributeToken, Me.AttributeToken) AndAlso _
+               Object.Equals(Attribute.Lemma, Me.Lemma) AndAlso Object.Equals(Attribute.Value, Me.Value) Then
                 Result = True
             End If
         End If
@@ -211,7 +213,7 @@ Public Class LemmaAttribute
         Return HashCode
     End Function
     Public Overrides Function ToString() As String
-        Dim Result As String = Me.AttributeToken & " = " & Me.Value.ToString()
+        Dim Result As String = Me.AttributeToken & " = " & If(Me.Value Is Nothing, "", Me.Value.ToString())
 
         Return Result
     End Function

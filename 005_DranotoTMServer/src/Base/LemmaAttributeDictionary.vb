@@ -55,7 +55,7 @@ Public Class LemmaAttributeDictionary
     End Property
     <System.Runtime.InteropServices.ComVisible(False)> _
     Public Sub CopyTo(ByVal array() As LemmaAttribute, ByVal index As Integer)
-        Me.Dictionary.CopyTo(array, index)
+        Me.Dictionary.Values.CopyTo(array, index)
     End Sub
 #End Region
 

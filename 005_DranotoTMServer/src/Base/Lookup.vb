@@ -256,19 +256,18 @@ End Class
     End Function
 
     ''' <summary>
-    ''' Equality is decided by hash code alone, and the exact type must be LookupMatch; subclasses
+    ''' Equality is decided by Pair alone, and the exact type must be LookupMatch; subclasses
     ''' never compare equal.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing OrElse obj.GetType IsNot GetType(LookupMatch) Then Return False
         Dim Other As LookupMatch = CType(obj, LookupMatch)
-        If Other.GetHashcode <> Me.GetHashcode Then Return False
-        Return True
+        Return Object.Equals(Other.Pair, Me.Pair)
     End Function
 
     Public Overrides Function ToString() As String
         Return "Score: " & Me.Score.ToString(CultureInfo.InvariantCulture) & Environment.NewLine & _
-        Me.Pair.ToString & Environment.NewLine & _
+        If(Me.Pair Is Nothing, "", Me.Pair.ToString) & Environment.NewLine & _
         "LookupMatch.HashCode: " & Me.GetHashcode.ToString(CultureInfo.InvariantCulture)
     End Function
 End Class
@@ -306,8 +305,8 @@ End Class
     End Function
 
     ''' <summary>
-    ''' Both arrays must be non-null and hold the same number of entries; the hashes must then
-    ''' agree. Two results that both hold Nothing never compare equal.
+    ''' Both arrays must be non-null and hold the same matches, in any order. Two results that both
+    ''' hold Nothing never compare equal.
     ''' </summary>
     Public Overloads Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing OrElse obj.GetType IsNot GetType(LookupResult) Then Return False
@@ -315,7 +314,11 @@ End Class
         If Other.Count <> Me.Count OrElse _
         Other.Matches Is Nothing OrElse Me.Matches Is Nothing Then Return False
 
-        If Me.GetHashCode <> Other.GetHashCode Then Return False
+        Dim Rest As New ArrayList(Other.Matches)
+        For Each Match As LookupMatch In Me.Matches
+            If Rest.IndexOf(Match) < 0 Then Return False
+            Rest.Remove(Match)
+        Next
         Return True
     End Function
 
@@ -451,15 +454,16 @@ End Class
     End Function
 
     ''' <summary>
-    ''' Equality is decided by hash code alone. Only the exact type MemoryResult qualifies.
+    ''' Outcome, translation ID, error text and ProxyId must match. Only the exact type MemoryResult
+    ''' qualifies.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing OrElse obj.GetType IsNot GetType(MemoryResult) Then Return False
 
         Dim other As MemoryResult = CType(obj, MemoryResult)
 
-        If other.GetHashcode <> Me.GetHashcode Then Return False
-        Return True
+        Return other.OperationResult = Me.OperationResult AndAlso other.TranslationID = Me.TranslationID AndAlso _
+            String.Equals(other.ErrorDescription, Me.ErrorDescription) AndAlso String.Equals(other.ProxyId, Me.ProxyId)
     End Function
 
     Public Overrides Function GetHashCode() As Integer
@@ -505,7 +509,7 @@ End Class
     End Function
     <ComVisible(False)> _
     Public Overloads Sub CopyTo(ByVal array() As MemoryResult, ByVal index As Integer)
-        MyBase.CopyTo(array, index)
+        Me.Dictionary.Values.CopyTo(array, index)
     End Sub
 End Class
 End Namespace

@@ -119,12 +119,12 @@ Namespace Base
     End Function
 
     ''' <summary>
-    ''' Equality is decided by hash code alone, and only the exact type Project qualifies.
+    ''' PrjID and PrjTitle must match, and only the exact type Project qualifies.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing OrElse obj.GetType IsNot GetType(Project) Then Return False
         Dim Other As Project = DirectCast(obj, Project)
-        If Other.GetHashcode <> Me.GetHashcode Then Return False
+        If Other.PrjID <> Me.PrjID OrElse Not String.Equals(Other.PrjTitle, Me.PrjTitle) Then Return False
 
         Return True
     End Function

@@ -359,8 +359,8 @@ Namespace Base
         End Property
 
         ''' <summary>
-        ''' Two results count as equal when their GetHashCode values match. Only OperationResult,
-        ''' ProxyId and ErrorDescription take part, and any other state is not compared.
+        ''' Two results count as equal when OperationResult, ProxyId and ErrorDescription match, and
+        ''' any other state is not compared.
         ''' </summary>
         Public Overloads Overrides Function Equals(obj As Object) As Boolean
             Dim SearchResultObj As ProjectResult
@@ -375,7 +375,8 @@ Namespace Base
             End If
             SearchResultObj = DirectCast(obj, ProjectResult)
 
-            If SearchResultObj.GetHashCode = Me.GetHashCode Then
+            If SearchResultObj.OperationResult = Me.OperationResult AndAlso String.Equals(SearchResultObj.ProxyId, Me.ProxyId) AndAlso _
+               String.Equals(SearchResultObj.ErrorDescription, Me.ErrorDescription) Then
                 Return True
             Else
                 Return False
@@ -867,7 +868,7 @@ Namespace Base
         End Property
 
         ''' <summary>
-        ''' Equality is decided by hash, as in ProjectResult.Equals. Only objects of exactly type
+        ''' Equality is decided as in ProjectResult.Equals. Only objects of exactly type
         ''' ProjectPackageResult can match.
         ''' </summary>
         Public Overloads Overrides Function Equals(obj As Object) As Boolean
@@ -881,7 +882,8 @@ Namespace Base
             End If
             SearchResultObj = DirectCast(obj, ProjectPackageResult)
 
-            If SearchResultObj.GetHashCode = Me.GetHashCode Then
+            If SearchResultObj.OperationResult = Me.OperationResult AndAlso String.Equals(SearchResultObj.ProxyId, Me.ProxyId) AndAlso _
+               String.Equals(SearchResultObj.ErrorDescription, Me.ErrorDescription) Then
                 Return True
             Else
                 Return False

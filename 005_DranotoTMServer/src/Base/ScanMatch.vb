@@ -389,14 +389,26 @@ Public Class ScanMatch
 
     ''' <summary>
     ''' The exact runtime type must be ScanMatch, so a subclass instance never equals a ScanMatch.
-    ''' Equality comes from GetHashCode alone, which means two matches that differ only in Score are
-    ''' equal.
+    ''' Equality compares the fields that GetHashCode uses, which means two matches that differ only
+    ''' in Score are equal.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         If obj Is Nothing OrElse obj.GetType IsNot GetType(ScanMatch) Then Return False
         Dim sm As ScanMatch = CType(obj, ScanMatch)
-        If sm.GetHashCode = Me.GetHashCode Then Return True
-        Return False
+        Return sm.m_IsDeleted = m_IsDeleted AndAlso sm.m_IsFoundAsWholeMdbSentence = m_IsFoundAsWholeMdbSentence AndAlso _
+            sm.m_IsGuaranteed = m_IsGuaranteed AndAlso sm.m_SrcDateStamp = m_SrcDateStamp AndAlso _
+            sm.m_TgtDateStamp = m_TgtDateStamp AndAlso sm.m_PrjFileID = m_PrjFileID AndAlso sm.m_PrjID = m_PrjID AndAlso _
+            sm.m_IsRepaired = m_IsRepaired AndAlso sm.m_SrcTranslationID = m_SrcTranslationID AndAlso _
+            sm.m_IsSrcSrc = m_IsSrcSrc AndAlso sm.m_SrcPrimaryLangID = m_SrcPrimaryLangID AndAlso _
+            sm.m_SrcSubLangID = m_SrcSubLangID AndAlso sm.m_TgtTranslationID = m_TgtTranslationID AndAlso _
+            sm.m_IsTgtSrc = m_IsTgtSrc AndAlso sm.m_TgtPrimaryLangID = m_TgtPrimaryLangID AndAlso _
+            sm.m_TgtSubLangID = m_TgtSubLangID AndAlso String.Equals(sm.m_Client, m_Client) AndAlso _
+            String.Equals(sm.m_SrcUserNick, m_SrcUserNick) AndAlso String.Equals(sm.m_Subject, m_Subject) AndAlso _
+            String.Equals(sm.m_TgtUserNick, m_TgtUserNick) AndAlso String.Equals(sm.m_PrjFilename, m_PrjFilename) AndAlso _
+            String.Equals(sm.m_PrjRowID, m_PrjRowID) AndAlso String.Equals(sm.m_PrjTitle, m_PrjTitle) AndAlso _
+            String.Equals(sm.m_SrcSentence, m_SrcSentence) AndAlso String.Equals(sm.m_SrcFound, m_SrcFound) AndAlso _
+            String.Equals(sm.m_TgtSentence, m_TgtSentence) AndAlso String.Equals(sm.m_TgtFound, m_TgtFound) AndAlso _
+            String.Equals(sm.m_TgtProposed, m_TgtProposed)
 
     End Function
 

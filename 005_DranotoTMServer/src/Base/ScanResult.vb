@@ -95,18 +95,22 @@ Namespace Base
         End Function
 
         ''' <summary>
-        ''' Override to compare two objects to see that their hashcodes match
+        ''' Override to compare two objects to see that they hold the same matches
         ''' </summary>
         Public Overrides Function Equals(ByVal Obj As Object) As Boolean
-            ' Equality rests on equal Count and equal combined hash, so the same matches in a
+            ' Equality rests on equal Count and the same matches, so the same matches in a
             ' different order compare equal. A result whose Matches is Nothing is never equal to
             ' anything, including another such result.
             If ((Not (Obj Is Nothing)) AndAlso (Obj.GetType Is GetType(ScanResult))) = True Then
                 Dim objResult As ScanResult = CType(Obj, ScanResult)
                 If (objResult.Count = Me.Count) AndAlso _
                   (Not (objResult.Matches Is Nothing)) AndAlso _
-                  (Not (Me.Matches Is Nothing)) AndAlso _
-                  (Me.GetHashCode = objResult.GetHashCode) Then
+                  (Not (Me.Matches Is Nothing)) Then
+                    Dim Rest As New System.Collections.ArrayList(objResult.Matches)
+                    For Each Match As ScanMatch In Me.Matches
+                        If Rest.IndexOf(Match) < 0 Then Return (False)
+                        Rest.Remove(Match)
+                    Next
                     Return (True)
                 Else
                     Return (False)

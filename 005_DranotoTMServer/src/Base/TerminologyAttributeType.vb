@@ -141,7 +141,14 @@ Namespace Base
             Return True
         End Function
 
-        Public Function ToString() As [String]
+        ''' <summary>
+        ''' Token alone, with Nothing hashed as "", as Equals compares it.
+        ''' </summary>
+        Public Overrides Function GetHashCode() As Integer
+            Return If(Me.Token, "").GetHashCode
+        End Function
+
+        Public Overrides Function ToString() As [String]
             ' For example, Token "abc" with Name "Abc" gives "abc (Abc)".
             Return Me.Token + " (" + Me.Name + ")"
         End Function

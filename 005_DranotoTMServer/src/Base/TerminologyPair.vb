@@ -192,9 +192,8 @@ Namespace Base
         End Function
 
         ''' <summary>
-        ''' Compares the current object with other distinct to NULL, comparing the hash 
-        ''' codes to determine if they are the same, depending on the values it holds 
-        ''' (attributes).
+        ''' Compares the current object with other distinct to NULL, comparing the values
+        ''' that build the hash code to determine if they are the same.
         ''' </summary>
         ''' <param name="obj">Object to compare with</param>
         ''' <returns>True if the objects are the same, False in other case or if the 
@@ -206,10 +205,10 @@ Namespace Base
                 Return False
             End If
             pair = CType(obj, TerminologyPair)
-            ' Equality is only hash equality. Because the lemma hashes are combined by XOR,
-            ' swapping SrcLemma and TgtLemma gives the same hash, so a pair compares equal to its
-            ' reverse. Any other hash collision also counts as equal.
-            Return (pair.GetHashCode() = Me.GetHashCode())
+            ' RelationID and RelationTypeID are left out, as in GetHashCode.
+            Return pair.DateStamp = DateStamp AndAlso String.Equals(pair.RelationToken, RelationToken) AndAlso _
+                String.Equals(pair.UserNick, UserNick) AndAlso Object.Equals(pair.SrcLemma, SrcLemma) AndAlso _
+                Object.Equals(pair.TgtLemma, TgtLemma)
         End Function
 
 #End Region

@@ -70,7 +70,7 @@ Namespace Base
                 m_tgtLemmaID = value
             End Set
         End Property
-        <XmlElement(Elementname:="DateStamp", IsNullable:=True, [Namespace]:="http://www.dranoto.com/schema/TMServer")> _
+        <XmlElement(Elementname:="DateStamp", IsNullable:=False, [Namespace]:="http://www.dranoto.com/schema/TMServer")> _
         Public Property DateStamp() As DateTime
             Get
                 Return m_dateStamp
@@ -88,7 +88,7 @@ Namespace Base
                 m_userNick = value
             End Set
         End Property
-        <XmlElement(Elementname:="PermissionLevel", IsNullable:=True, [Namespace]:="http://www.dranoto.com/schema/TMServer")> _
+        <XmlElement(Elementname:="PermissionLevel", IsNullable:=False, [Namespace]:="http://www.dranoto.com/schema/TMServer")> _
         Public Property PermissionLevel() As Integer
             Get
                 Return m_permissionLevel

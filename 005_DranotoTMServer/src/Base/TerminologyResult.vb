@@ -124,9 +124,8 @@ Namespace Base
             Me.m_DeletedRelationsCount = newCount
         End Sub
         ''' <summary>
-        ''' Compares this object with other distinct to NULL, comparing the hash 
-        ''' codes to determine if they are the same, depending on the values it holds 
-        ''' (attributes).
+        ''' Compares this object with other distinct to NULL, comparing the values
+        ''' that build the hash code to determine if they are the same.
         ''' </summary>
         ''' <param name="obj">Object to compare with</param>
         ''' <returns>True if the objects are the same, False in other case or if the 
@@ -137,9 +136,9 @@ Namespace Base
                 Return False
             End If
             add = CType(obj, TerminologyResult)
-            ' Equality is only hash equality. The XOR in GetHashCode means swapped source and
-            ' target lemma IDs still compare equal.
-            Return (add.GetHashCode() = Me.GetHashCode())
+            Return add.OperationResult = Me.OperationResult AndAlso add.RelationID = Me.RelationID AndAlso _
+                add.SrcLemmaID = Me.SrcLemmaID AndAlso add.TgtLemmaID = Me.TgtLemmaID AndAlso _
+                String.Equals(add.ProxyId, ProxyId) AndAlso String.Equals(add.ErrorDescription, ErrorDescription)
         End Function
 
         ''' <summary>

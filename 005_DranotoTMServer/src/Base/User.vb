@@ -187,13 +187,15 @@ Public Class User
 
     ''' <summary>
     ''' Equality requires the exact type User, so subclasses never compare equal. It also requires
-    ''' equal hash codes and a match from the comparer on both the password and the salt.
+    ''' equal IsActive, LatestLogon, UserId and FullName and a match from the comparer on both the
+    ''' password and the salt.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim comparer As New ByteArrayComparer
         If Not (obj Is Nothing) AndAlso obj.GetType Is GetType(User) Then
             Dim otherUser As User = CType(obj, User)
-            If otherUser.GetHashCode = Me.GetHashCode AndAlso _
+            If otherUser.IsActive = Me.IsActive AndAlso otherUser.LatestLogon = Me.LatestLogon AndAlso _
+                               String.Equals(otherUser.UserId, Me.UserId) AndAlso String.Equals(otherUser.FullName, Me.FullName) AndAlso _
                                comparer.AreEqual(otherUser.Password, Me.Password) AndAlso _
                                comparer.AreEqual(otherUser.PasswordSalt, Me.PasswordSalt) Then
                 Return True

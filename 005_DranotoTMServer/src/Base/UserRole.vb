@@ -46,13 +46,13 @@ Namespace Base
 		End Property
 
         ''' <summary>
-        ''' Equality rests only on the hash of PermissionLevel and UserRoleId. Two roles that differ
-        ''' only in Restricted compare equal.
+        ''' Equality rests only on PermissionLevel and UserRoleId. Two roles that differ only in
+        ''' Restricted compare equal.
         ''' </summary>
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
             If Not (obj Is Nothing) AndAlso obj.GetType Is GetType(UserRole) Then
                 Dim otherRole As UserRole = CType(obj, UserRole)
-                If otherRole.GetHashCode = Me.GetHashCode Then
+                If otherRole.PermissionLevel = Me.PermissionLevel AndAlso String.Equals(otherRole.UserRoleId, Me.UserRoleId) Then
                     Return True
                 End If
             End If

@@ -177,9 +177,8 @@ Namespace Selection
             ' ignored.
             If obj.GetType Is GetType(Criterion) Then
                 Dim other As Criterion = DirectCast(obj, Criterion)
-                ' VB string comparison treats Nothing as "", so a Nothing name equals an empty
-                ' name.
-                If other.Name <> Me.Name Then Return False
+                ' A Nothing name differs from an empty one, as their hash codes do.
+                If Not String.Equals(other.Name, Me.Name) Then Return False
                 If other.ValueDataType <> Me.ValueDataType Then Return False
                 If other.DisplayName <> Me.DisplayName Then Return False
 

@@ -209,7 +209,8 @@ Namespace Selection
 
         Public Overrides Function GetHashCode() As Integer Implements IGroupableCriteria.GetHashCode
             ' XOR makes the hash independent of order, so a reordered group hashes the same.
-            Dim hc As Integer = Me.EntryType.GetHashCode()
+            ' EntryType is left out, as Equals does not compare it.
+            Dim hc As Integer = 0
             Dim crit As IGroupableCriteria
             For Each crit In m_Criteria.Values
                 If crit IsNot Nothing Then

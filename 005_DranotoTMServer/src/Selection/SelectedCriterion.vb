@@ -130,7 +130,7 @@ Namespace Selection
         ''' Returns a string with the information of the condition.
         ''' </summary>
         Public Overrides Function ToString() As String
-            Return Me.Criterion.ToString & " " & Me.[Operator].ToString & " " & m_Value.ToString
+            Return Me.Criterion.ToString & " " & Me.[Operator].ToString & " " & If(m_Value Is Nothing, "", m_Value.ToString)
         End Function
 
         ''' <summary>
@@ -151,8 +151,9 @@ Namespace Selection
 
             Dim condObj As SelectedCriterion = CType(obj, SelectedCriterion)
             ' Only Criterion, Operator and Value take part. TerminologyAttributeToken and
-            ' DisplayValue don't. Value uses boxed Equals, so an Integer 5 and a Short 5 differ.
-            If Me.Criterion.Equals(condObj.Criterion) AndAlso Me.[Operator] = condObj.[Operator] AndAlso Me.Value.Equals(condObj.Value) Then
+            ' DisplayValue don't. Value uses boxed Equals, so an Integer 5 and a Short 5 differ, and
+            ' two Nothing values are equal.
+            If Me.Criterion.Equals(condObj.Criterion) AndAlso Me.[Operator] = condObj.[Operator] AndAlso Object.Equals(Me.Value, condObj.Value) Then
                 ret = True
             Else
                 ret = False
