@@ -47,6 +47,7 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
             Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Completed call to AddTranslationPairs on binary TCP service without errors.")
         Catch ex As Exception
             Tracing.Instance.Trace(Tracing.ts.TraceError, "Error while trying to AddTranslationPairs (binary TCP): " & Environment.NewLine & ex.Message & Environment.NewLine & "Stack trace: " & Environment.NewLine & ex.StackTrace)
+            Throw
         End Try
         Return result
     End Function
@@ -92,7 +93,7 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
             Return m_MyService.DeleteRelation(Relation)
         Catch ex As Exception
             System.Diagnostics.Debugger.Break()
-            Return Nothing
+            Throw
         Finally
         End Try
     End Function
@@ -152,9 +153,12 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
     '  Scan, DeleteSentence, UpdateSentence, AddTerminology, DeleteRelation,
     '  UpdateLemma
 
-    Private Function BeginAsyncCall(ByVal Info As Object, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState, ByVal ProxyOperation As ProxyOperations) As System.IAsyncResult
+    Private Function BeginAsyncCall(ByVal Info As Object, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState, ByVal ProxyOperation As ProxyOperations, Optional ByVal IsDelete As Boolean = False) As System.IAsyncResult
         Dim result As IAsyncResult = Nothing
         CheckStatusForCall(ProxyOperation)
+        ' The flag is set before the call starts, so a callback that calls End at once clears it.
+        IsInAsyncCall = True
+        Try
         If Info.GetType Is GetType(Base.TranslationPair) Then
             Dim d = New AddTranslationPairDelegate(AddressOf m_MyService.AddTranslationPair)
             result = d.BeginInvoke(Info, Callback, State)
@@ -178,7 +182,7 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
             result = d.BeginInvoke(Info, Callback, State)
         ElseIf Info.GetType Is GetType(Base.SentenceInfo) Then
             Dim myInfo As Base.SentenceInfo = CType(Info, Base.SentenceInfo)
-            If myInfo.NewSentence = "" Then
+            If IsDelete Then
                 Dim d = New DeleteSentenceDelegate(AddressOf m_MyService.DeleteSentence)
                 result = d.BeginInvoke(myInfo, Callback, State)
             Else
@@ -203,7 +207,10 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
         Else
             Throw New NotSupportedException(ExHandler.GetString("BinaryTcpUnknownType"))
         End If
-        IsInAsyncCall = True
+        Catch
+            IsInAsyncCall = False
+            Throw
+        End Try
         Return result
     End Function
 
@@ -254,7 +261,7 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
     Public Overrides Function BeginDeleteSentence(ByVal sentence As Base.SentenceInfo, ByVal callback As System.AsyncCallback, ByVal state As AsyncCallState) As System.IAsyncResult
         If sentence Is Nothing Then Throw New ArgumentNullException("sentence")
         sentence.NewSentence = ""
-        Return BeginAsyncCall(sentence, callback, state, ProxyOperations.Write)
+        Return BeginAsyncCall(sentence, callback, state, ProxyOperations.Write, True)
     End Function
 
     Public Overrides Function EndDeleteSentence(ByVal ar As System.IAsyncResult) As Base.MemoryResult
@@ -342,7 +349,7 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
     End Function
 
     Public Overrides Function BeginAutoSearch(ByVal AutoSearchInfo As Base.AutoSearchInfo, ByVal Callback As AsyncCallback, ByVal State As AsyncCallState) As System.IAsyncResult
-        Return BeginAsyncCall(AutoSearchInfo, Callback, State, ProxyOperations.Write)
+        Return BeginAsyncCall(AutoSearchInfo, Callback, State, ProxyOperations.Read)
     End Function
 
     Public Overrides Function EndAutoSearch(ByVal ar As System.IAsyncResult) As Base.AutoSearchResult

@@ -160,7 +160,7 @@ Public Class ProxyConfiguration
 
     Public Function IsHttp() As Boolean Implements IProxyConfiguration.IsHttp
             ' Check DestinationUri
-            If [String].Compare(Me.DestinationUri.Substring(0, Me.HttpProtocol.Length), Me.HttpProtocol, _
+            If [String].Compare(Me.DestinationUri, 0, Me.HttpProtocol, 0, Me.HttpProtocol.Length, _
                                 True, CultureInfo.InvariantCulture) = 0 Then
                 Return True
             End If
@@ -168,7 +168,7 @@ Public Class ProxyConfiguration
 
     Public Function IsSoapTcp() As Boolean Implements IProxyConfiguration.IsSoapTcp
             ' Check DestinationUri
-            If [String].Compare(Me.DestinationUri.Substring(0, Me.SoapTcpProtocol.Length), Me.SoapTcpProtocol, _
+            If [String].Compare(Me.DestinationUri, 0, Me.SoapTcpProtocol, 0, Me.SoapTcpProtocol.Length, _
                                 True, CultureInfo.InvariantCulture) = 0 Then
                 Return True
             End If
@@ -176,7 +176,7 @@ Public Class ProxyConfiguration
 
     Public Function IsBinaryTcp() As Boolean Implements IProxyConfiguration.IsBinaryTcp
             ' Check DestinationUri
-            If [String].Compare(Me.DestinationUri.Substring(0, Me.BinaryTcpProtocol.Length), Me.BinaryTcpProtocol, _
+            If [String].Compare(Me.DestinationUri, 0, Me.BinaryTcpProtocol, 0, Me.BinaryTcpProtocol.Length, _
                                 True, CultureInfo.InvariantCulture) = 0 Then
                 Return True
             End If
@@ -190,7 +190,7 @@ Public Class ProxyConfiguration
         'set to true to check false statements
         Dim return_value As Boolean = True
 
-        ' This returns early because the protocol checks below call Substring on DestinationUri.
+        ' This returns early because the protocol checks below read DestinationUri.
         If String.IsNullOrEmpty(Me.DestinationUri) = True Then
             return_value = False
             Return return_value
@@ -221,7 +221,7 @@ Public Class ProxyConfiguration
         Dim return_value As Boolean
 
         'first, Protocoll check
-        If [String].Compare(Me.DestinationUri.Substring(0, Me.SecureHttpProtocol.Length), Me.SecureHttpProtocol, _
+        If [String].Compare(Me.DestinationUri, 0, Me.SecureHttpProtocol, 0, Me.SecureHttpProtocol.Length, _
                             True, CultureInfo.InvariantCulture) = 0 Then
             return_value = True
         End If
@@ -243,8 +243,8 @@ Public Class ProxyConfiguration
 
                 ' Init with immutable property hashcode
                 returnvalue = m_EncryptSecureConversation.GetHashCode() Xor _
-                        m_SignSecureConversation.GetHashCode() Xor _
-                         m_ReceiveEvents.GetHashCode()
+                        (m_SignSecureConversation.GetHashCode() << 1) Xor _
+                         (m_ReceiveEvents.GetHashCode() << 2)
                 If Not (m_DestinationUri Is Nothing) Then
                     returnvalue = returnvalue Xor m_DestinationUri.GetHashCode()
                 End If
@@ -278,11 +278,15 @@ Public Class ProxyConfiguration
         Dim other As ProxyConfiguration
         Dim returnvalue As [Boolean] = False
 
-        ' Equality is hash equality only. The type must match exactly, so subclasses never compare
-        ' equal. Any two invalid configurations, or two whose hashes collide, compare equal.
+        ' Equal hashes and equal hashed fields make equality. The type must match exactly, so
+        ' subclasses never compare equal.
         If Not (obj Is Nothing) AndAlso obj.[GetType]() Is GetType(ProxyConfiguration) Then
             other = CType(obj, ProxyConfiguration)
-            If GetHashCode() = other.GetHashCode() Then
+            If GetHashCode() = other.GetHashCode() AndAlso m_EncryptSecureConversation = other.m_EncryptSecureConversation _
+                    AndAlso m_SignSecureConversation = other.m_SignSecureConversation AndAlso m_ReceiveEvents = other.m_ReceiveEvents _
+                    AndAlso String.Equals(m_DestinationUri, other.m_DestinationUri) AndAlso String.Equals(m_STRDestinationUri, other.m_STRDestinationUri) _
+                    AndAlso (String.IsNullOrEmpty(m_STRDestinationUri) OrElse _
+                        (String.Equals(m_STRUsername, other.m_STRUsername) AndAlso String.Equals(m_STRPassword, other.m_STRPassword))) Then
                 returnvalue = True
             End If
         End If

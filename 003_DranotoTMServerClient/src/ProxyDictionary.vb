@@ -87,14 +87,13 @@ Public Class ProxyDictionary
             If Proxy Is Nothing Then
                 Throw New ArgumentNullException("Proxy")
             End If
-            ' This is the proxy's hash code as invariant text, for example -42 gives "-42". It is
-            ' not the Id that Add uses as the key.
-            Return Proxy.GetHashCode.ToString(CultureInfo.InvariantCulture)
+            ' This is the proxy's Id, the key that Add uses.
+            Return Proxy.Id
         End Get
     End Property
 
     Public Sub CopyTo(ByVal Array() As IClientProxy, ByVal Index As Integer)
-        MyBase.CopyTo(Array, Index)
+        Dictionary.Values.CopyTo(Array, Index)
     End Sub
 
 End Class

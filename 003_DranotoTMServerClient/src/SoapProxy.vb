@@ -129,14 +129,20 @@ Imports System.Xml
         Dim Ar As System.IAsyncResult = Nothing
         CheckStatusForCall(ProxyOperation)
         Dim Envelope As SoapEnvelope = GetEnvelope(Info, SoapAction)
+        ' The flag is set before BeginSendRequestResponse, so a callback that calls End*** at once
+        ' clears it; a Begin call that throws clears it again and leaves the proxy usable. While
+        ' it is set, every other call, CallService and Dispose are refused, which allows one
+        ' outstanding asynchronous call per proxy.
+        IsInAsyncCall = True
         ' State is handed to WSE as the asynchronous state object and Callback is invoked on
         ' completion. The matching End*** method must be called with the returned IAsyncResult
         ' to read the result and clear the pending flag.
-        Ar = MyBase.BeginSendRequestResponse(SoapAction, Envelope, Callback, State)
-        ' The flag is set only after BeginSendRequestResponse returns, so a Begin call that
-        ' throws leaves the proxy usable. While it is set, every other call, CallService and
-        ' Dispose are refused, which allows one outstanding asynchronous call per proxy.
-        IsInAsyncCall = True
+        Try
+            Ar = MyBase.BeginSendRequestResponse(SoapAction, Envelope, Callback, State)
+        Catch
+            IsInAsyncCall = False
+            Throw
+        End Try
         Return Ar
     End Function
 
@@ -273,7 +279,7 @@ Imports System.Xml
     End Function
 
     Public Function BeginAutoSearch(ByVal AutoSearchInfo As AutoSearchInfo, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState) As System.IAsyncResult Implements IClientProxy.BeginAutoSearch
-        Return BeginAsyncCall(AutoSearchInfo, Callback, State, ProxyOperations.Write, "AutoSearch")
+        Return BeginAsyncCall(AutoSearchInfo, Callback, State, ProxyOperations.Read, "AutoSearch")
     End Function
 
     Public Function EndAutoSearch(ByVal ar As System.IAsyncResult) As AutoSearchResult Implements IClientProxy.EndAutoSearch
@@ -408,7 +414,7 @@ Imports System.Xml
     End Function
 
     Public Function AutoSearch(ByVal AutoSearchInfo As Dranoto.TMServer.Base.AutoSearchInfo) As Dranoto.TMServer.Base.AutoSearchResult Implements IClientProxy.AutoSearch
-        CheckStatusForCall(ProxyOperations.Write)
+        CheckStatusForCall(ProxyOperations.Read)
         Return DirectCast(CallService(AutoSearchInfo, "AutoSearch", GetType(AutoSearchResult)), AutoSearchResult)
     End Function
 
@@ -700,7 +706,7 @@ Imports System.Xml
                     (m_Configuration.Equals(ProxySoap.m_Configuration)) AndAlso _
                     (MyBase.Equals(ProxySoap)) AndAlso _
                     (Me.m_EventReceiverUri = ProxySoap.m_EventReceiverUri) AndAlso _
-                    (m_EventReceiverUri.Equals(ProxySoap.EventReceiver)) Then
+                    (Me.EventReceiver Is ProxySoap.EventReceiver) Then
                     bAreEqual = True
                 End If
             End If

@@ -547,7 +547,7 @@ Public Class TMServerEnabler
 
 						' Set the proxy id.
 
-						Me.m_AddTranslationPairResults(CallState.ArrayIndex).ProxyId = Proxy.Id
+						If Me.m_AddTranslationPairResults(CallState.ArrayIndex) IsNot Nothing Then Me.m_AddTranslationPairResults(CallState.ArrayIndex).ProxyId = Proxy.Id
 					End SyncLock
 
 					' Call the completed events.
@@ -1745,10 +1745,10 @@ Public Class TMServerEnabler
 	Protected Function MergeAddTranslationPairResults() As MemoryResultDictionary
 		Dim Results As New MemoryResultDictionary()
 
-		' Each slot is expected to hold a result whose ProxyId was set in
-		' EndAddTranslationPair. The ProxyId becomes the dictionary key.
+		' Each result's ProxyId was set in EndAddTranslationPair and becomes the dictionary key.
+		' A slot whose proxy returned no result is skipped.
 		For i As Integer = Me.m_AddTranslationPairResults.GetLowerBound(0) To Me.m_AddTranslationPairResults.GetUpperBound(0)
-			Results.Add(Me.m_AddTranslationPairResults(i).ProxyId(), Me.m_AddTranslationPairResults(i))
+			If Me.m_AddTranslationPairResults(i) IsNot Nothing Then Results.Add(Me.m_AddTranslationPairResults(i).ProxyId(), Me.m_AddTranslationPairResults(i))
 		Next
 
 		Return Results
@@ -1817,7 +1817,7 @@ Public Class TMServerEnabler
 			End If
 
 			' When a proxy with the same Id is already registered, that existing proxy is kept
-			' and its key returned. The newly built proxy is not added.
+			' and its key returned. The newly built proxy is not added, and is disposed.
 			If m_Proxies.KeyExists(NewProxy.Id) = False Then
 				NewProxyKey = m_Proxies.Add(NewProxy)
 				Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "New proxy key: " & NewProxyKey)
@@ -1834,12 +1834,16 @@ Public Class TMServerEnabler
 				End If
 			Else
 				Dim TempProxy As IClientProxy = m_Proxies.Item(NewProxy.Id)
+				NewProxy.Dispose()
 
 				NewProxyKey = TempProxy.Id
 
 				Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Existing proxy key: " & NewProxyKey)
 
 				If NewProxyKey <> String.Empty Then
+					' The handlers are removed first, so each stays added once.
+					RemoveHandler TempProxy.Progress, AddressOf Me.OnProxyProgress
+					RemoveHandler TempProxy.Completed, AddressOf Me.OnProxyCompleted
 					AddHandler TempProxy.Progress, AddressOf Me.OnProxyProgress
 					AddHandler TempProxy.Completed, AddressOf Me.OnProxyCompleted
 

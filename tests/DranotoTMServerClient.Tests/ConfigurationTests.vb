@@ -25,6 +25,7 @@ Public Class ConfigurationTests
     <InlineData("https://localhost/TEAMserver/WebService/SoapService.ashx", "admin", False, ProxyOperations.Write, True)>
     <InlineData("soap.tcp://localhost:18781/TEAMserver/WebService/SoapService.ashx", "admin", False, ProxyOperations.Read, True)>
     <InlineData("tcp://localhost:1846/TMServer", "admin", False, ProxyOperations.Test, True)>
+    <InlineData("tcp://h", "admin", False, ProxyOperations.Read, True)>
     <InlineData("ftp://localhost/TEAMserver/WebService", "admin", False, ProxyOperations.Read, False)>
     <InlineData("", "admin", False, ProxyOperations.Read, False)>
     <InlineData(Nothing, "admin", False, ProxyOperations.Read, False)>
@@ -46,7 +47,7 @@ Public Class ConfigurationTests
     End Sub
 
     ' The hash covers the flags, DestinationUri and, only with an STRDestinationUri, the STR user
-    ' and password; never AllowedOperations. Equality is hash equality.
+    ' and password; never AllowedOperations. Equality compares the hash and those fields.
     <Theory>
     <InlineData("", Http, "other", ProxyOperations.Read, True)>
     <InlineData(Issuer, Http, "other", ProxyOperations.Read, False)>
@@ -62,10 +63,15 @@ Public Class ConfigurationTests
     End Sub
 
     <Fact>
-    Public Sub InvalidConfigurationsAreEqualAndSubclassesNever()
+    Public Sub DistinctConfigurationsDifferAndSubclassesNeverEqual()
         Dim invalid As ProxyConfiguration = Config("ftp://localhost/a")
         Assert.Equal(0, invalid.GetHashCode())
-        Assert.True(invalid.Equals(Config(Http, operations:=ProxyOperations.None)))
+        Assert.False(invalid.Equals(Config(Http, operations:=ProxyOperations.None)))
+        Dim encrypted As ProxyConfiguration = Config(Http)
+        Dim signed As ProxyConfiguration = Config(Http)
+        encrypted.EncryptSecureConversation = True
+        signed.SignSecureConversation = True
+        Assert.False(encrypted.Equals(signed) OrElse encrypted.GetHashCode() = signed.GetHashCode())
 
         Dim derived As New DerivedConfiguration()
         derived.DestinationUri = Http
@@ -87,6 +93,10 @@ Public Class ConfigurationTests
         Dim first As New SoapProxy(Config(Http))
         Assert.Equal(first.Id, proxies.Add(first))
         Assert.Same(first, proxies.FirstProxy)
+        Assert.True(first.Equals(first))
+        Dim copy(0) As IClientProxy
+        proxies.CopyTo(copy, 0)
+        Assert.Same(first, copy(0))
 
         Dim ex = Assert.Throws(Of TMServerEnablerException)(Function() proxies.Add(New SoapProxy(Config(Http))))
         Assert.Equal(ExHandler.GetString("ProxyConfigExists"), ex.Message)

@@ -36,6 +36,11 @@ Public Class ServerTests
             enabler.ConfigureProxy(id, readOnlyConfig)
             Assert.Throws(Of ProxyConfigurationException)(Function() enabler.AddTranslationPair(id, Pair("Read only " & kind, "Nur lesen")))
             Assert.NotNull(enabler.Scan(id, New ScanInfo() With {.SrcSentence = "Read only", .SrcLangID = 1033, .TgtLangID = 1031}))
+            Assert.NotNull(enabler.AutoSearch(id, New AutoSearchInfo()))
+            Dim searched As New ManualResetEvent(False)
+            AddHandler enabler.AutoSearchCompleted, Sub(r) searched.Set()
+            Assert.Equal(1, enabler.BeginAutoSearch(New AutoSearchInfo()))
+            Assert.True(searched.WaitOne(30000))
 
             enabler.RemoveProxy(id)
             Assert.Throws(Of TMServerEnablerException)(Function() enabler.IsProxyAlive(id))
@@ -195,6 +200,33 @@ Public Class ServerTests
             Assert.True(completed.WaitOne(30000))
             Assert.True(SpinWait.SpinUntil(Function() scans.Count = 2, 30000))
             Assert.All(scans, Sub(r) Assert.Equal(100.0, r.Matches(0).Score))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CallsToAStoppedServerFail()
+        Dim stopped As New ServerFixture()
+        Using enabler As New TMServerEnabler()
+            Dim ids As String()
+            Try
+                ids = {enabler.CreateProxy(stopped.Config("http")), enabler.CreateProxy(stopped.Config("tcp"))}
+                Assert.True(enabler.IsAlive())
+            Finally
+                stopped.Dispose()
+            End Try
+            For Each id As String In ids
+                Assert.IsNotType(Of NullReferenceException)(Assert.ThrowsAny(Of Exception)(Function() enabler.AddTranslationPairs(id, New ProjectTranslationPairs())))
+                Assert.IsNotType(Of NullReferenceException)(Assert.ThrowsAny(Of Exception)(Function() enabler.DeleteRelation(id, New RelationInfo())))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyUpdateOverTcpDeletesNothing()
+        Using proxy As New BinaryTcpProxy(m_Server.Config("tcp"))
+            Dim added As MemoryResult = proxy.AddTranslationPair(Pair("An empty update keeps this.", "Bleibt."))
+            Dim update As New SentenceInfo() With {.TranslationID = added.TranslationID, .LangID = 1031, .NewSentence = ""}
+            Assert.NotEqual(MemoryOperationResults.Deleted, proxy.EndUpdateSentence(proxy.BeginUpdateSentence(update, Nothing, Nothing)).OperationResult)
         End Using
     End Sub
 
