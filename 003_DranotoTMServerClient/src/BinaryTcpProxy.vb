@@ -158,7 +158,6 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
         CheckStatusForCall(ProxyOperation)
         ' The flag is set before the call starts, so a callback that calls End at once clears it.
         IsInAsyncCall = True
-        Try
         If Info.GetType Is GetType(Base.TranslationPair) Then
             Dim d = New AddTranslationPairDelegate(AddressOf m_MyService.AddTranslationPair)
             result = d.BeginInvoke(Info, Callback, State)
@@ -205,12 +204,9 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
             Dim d = New UpdateProjectPackageDelegate(AddressOf m_MyService.UpdateProjectPackage)
             result = d.BeginInvoke(Info, Callback, State)
         Else
+            IsInAsyncCall = False
             Throw New NotSupportedException(ExHandler.GetString("BinaryTcpUnknownType"))
         End If
-        Catch
-            IsInAsyncCall = False
-            Throw
-        End Try
         Return result
     End Function
 
