@@ -152,7 +152,7 @@ Namespace Base
             ' DeletedRelationsCount is not part of the hash. ProxyId and ErrorDescription are
             ' skipped when Nothing. Unset IDs are all Integer.MinValue, and MinValue XOR MinValue
             ' XOR MinValue is MinValue.
-            hash = CType(Me.OperationResult, TerminologyOperationResults).GetHashCode Xor Me.RelationID.GetHashCode Xor Me.SrcLemmaID.GetHashCode Xor Me.TgtLemmaID.GetHashCode
+            hash = Me.OperationResult.GetHashCode Xor Me.RelationID.GetHashCode Xor Me.SrcLemmaID.GetHashCode Xor Me.TgtLemmaID.GetHashCode
             If Not ProxyId Is Nothing Then
                 hash = hash Xor ProxyId.GetHashCode
             End If
@@ -167,7 +167,7 @@ Namespace Base
             Return Me.RelationID.ToString(CultureInfo.InvariantCulture) + System.Environment.NewLine + _
                 Me.SrcLemmaID.ToString(CultureInfo.InvariantCulture) + System.Environment.NewLine + _
                 Me.TgtLemmaID.ToString(CultureInfo.InvariantCulture) + System.Environment.NewLine + _
-                CType(Me.OperationResult, TerminologyOperationResults).ToString + System.Environment.NewLine + _
+                Me.OperationResult.ToString + System.Environment.NewLine + _
                 Me.ErrorDescription
         End Function
 
