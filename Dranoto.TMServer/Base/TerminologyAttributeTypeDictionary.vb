@@ -63,11 +63,11 @@ Namespace Base
                     ' order. For example, key 1 gives the first value enumerated, and 0, a
                     ' negative number or anything above Count gives Nothing.
                     Dim counter As Integer = 0
-                    Dim token As Integer = CType(key, Integer)
+                    Dim ordinal As Integer = CType(key, Integer)
                     Dim tempValue As Object
                     For Each tempValue In Me.Dictionary.Values
                         counter += 1
-                        If counter = token Then
+                        If counter = ordinal Then
                             value = CType(tempValue, TerminologyAttributeType)
                         End If
                     Next
