@@ -363,7 +363,7 @@ Namespace Base
         ''' any other state is not compared.
         ''' </summary>
         Public Overloads Overrides Function Equals(obj As Object) As Boolean
-            Dim SearchResultObj As ProjectResult
+            Dim Other As ProjectResult
 
             If obj Is Nothing Then
                 Return False
@@ -373,10 +373,10 @@ Namespace Base
             If Not obj.GetType Is GetType(ProjectResult) Then
                 Return False
             End If
-            SearchResultObj = DirectCast(obj, ProjectResult)
+            Other = DirectCast(obj, ProjectResult)
 
-            If SearchResultObj.OperationResult = Me.OperationResult AndAlso String.Equals(SearchResultObj.ProxyId, Me.ProxyId) AndAlso _
-               String.Equals(SearchResultObj.ErrorDescription, Me.ErrorDescription) Then
+            If Other.OperationResult = Me.OperationResult AndAlso String.Equals(Other.ProxyId, Me.ProxyId) AndAlso _
+               String.Equals(Other.ErrorDescription, Me.ErrorDescription) Then
                 Return True
             Else
                 Return False
@@ -872,7 +872,7 @@ Namespace Base
         ''' ProjectPackageResult can match.
         ''' </summary>
         Public Overloads Overrides Function Equals(obj As Object) As Boolean
-            Dim SearchResultObj As ProjectPackageResult
+            Dim Other As ProjectPackageResult
 
             If obj Is Nothing Then
                 Return False
@@ -880,10 +880,10 @@ Namespace Base
             If Not obj.GetType Is GetType(ProjectPackageResult) Then
                 Return False
             End If
-            SearchResultObj = DirectCast(obj, ProjectPackageResult)
+            Other = DirectCast(obj, ProjectPackageResult)
 
-            If SearchResultObj.OperationResult = Me.OperationResult AndAlso String.Equals(SearchResultObj.ProxyId, Me.ProxyId) AndAlso _
-               String.Equals(SearchResultObj.ErrorDescription, Me.ErrorDescription) Then
+            If Other.OperationResult = Me.OperationResult AndAlso String.Equals(Other.ProxyId, Me.ProxyId) AndAlso _
+               String.Equals(Other.ErrorDescription, Me.ErrorDescription) Then
                 Return True
             Else
                 Return False
