@@ -77,7 +77,7 @@ Namespace Base
         ''' </summary>
         ''' <returns>Integer</returns>
         Public Overrides Function GetHashCode() As Integer
-            Dim intTemp As Integer = 0
+            Dim hash As Integer = 0
             Dim i As Integer
             If (Not (m_Matches Is Nothing)) Then
                 If (m_Matches.Length > 0) Then
@@ -86,12 +86,12 @@ Namespace Base
                             ' XOR of the match hashes ignores order, and two identical matches
                             ' cancel out. For example, the hashes of [m, m] and of an empty array
                             ' are both 0.
-                            intTemp = intTemp Xor m_Matches(i).GetHashCode()
+                            hash = hash Xor m_Matches(i).GetHashCode()
                         End If
                     Next i
                 End If
             End If
-            Return (intTemp)
+            Return (hash)
         End Function
 
         ''' <summary>
