@@ -38,7 +38,7 @@ Public Class LanguageTests
     <InlineData(-1)>
     <InlineData(64)>
     Public Sub SubLanguageOutsideSixBitsIsRefused(ByVal subLang As Integer)
-        Dim ex = Assert.Throws(Of ArgumentOutOfRangeException)(Sub() Language.MakeLangID(7, subLang))
+        Dim ex = Assert.Throws(Of ArgumentOutOfRangeException)(Sub() Language.MakeLangID(PrimaryLangID.German, subLang))
         Assert.Equal("SubLangID", ex.ParamName)
         Assert.StartsWith("Language does not have sub-language.", ex.Message)
     End Sub
