@@ -1,4 +1,4 @@
-// Stands in for WSE 3.0 (Microsoft.Web.Services3): the addressing types that part 003 and the
+// Stands in for WSE 3.0 (Microsoft.Web.Services3): the addressing types that TMServerEnabler and the
 // stand-in TM server use (EndpointReference, Action) and the addressing part of a message's context.
 using System;
 

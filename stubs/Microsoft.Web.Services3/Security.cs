@@ -1,4 +1,4 @@
-// Stands in for WSE 3.0 (Microsoft.Web.Services3): the security types part 003 uses
+// Stands in for WSE 3.0 (Microsoft.Web.Services3): the security types TMServerEnabler uses
 // (SecurityContextToken, LifeTime, AppliesTo, EncryptedData, MessageSignature) and the
 // security part of a message's context. Nothing here encrypts or signs: the token travels as
 // its identifier and expiry in the wsse:Security header, and EncryptedData / MessageSignature
@@ -87,7 +87,7 @@ namespace Microsoft.Web.Services3.Security.Tokens
 
 namespace Microsoft.Web.Services3.Design
 {
-    /// <summary>The service a token is meant for (set by part 003, read by nothing here).</summary>
+    /// <summary>The service a token is meant for (set by TMServerEnabler, read by nothing here).</summary>
     public class AppliesTo
     {
         public AppliesTo(Uri address)

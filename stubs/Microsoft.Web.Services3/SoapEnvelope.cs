@@ -1,5 +1,5 @@
 // Stands in for WSE 3.0 (Microsoft.Web.Services3): SoapEnvelope, a SOAP 1.1 envelope held as an
-// XmlDocument for part 003 and the stand-in TM server, with its body object read and written through XmlSerializer and its context
+// XmlDocument for TMServerEnabler and the stand-in TM server, with its body object read and written through XmlSerializer and its context
 // (addressing action, security tokens and markers) kept apart from the XML until it is sent.
 //
 // Wire format of the header, written just before a message is sent and read back when a

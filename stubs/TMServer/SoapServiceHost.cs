@@ -1,5 +1,5 @@
 // Stands in for the TM server (TEAMserver): its SOAP service at <base>/WebService/SoapService.ashx,
-// over HTTP and over soap.tcp, answering every action SoapProxy (part 003) sends
+// over HTTP and over soap.tcp, answering every action SoapProxy (TMServerEnabler) sends
 // (http://www.dranoto.com/schema/TMServer/<IService method>) from the shared Engine, for requests
 // whose security context token the token issuer issued and that has not expired. When a request
 // carries SoapProxy's TMServer/EventReceiverUrl header, the engine's progress goes to that address

@@ -1,5 +1,5 @@
 // Stands in for the TM server (TEAMserver): its token issuer at <base>/WebService/TokenIssuer.ashx,
-// which answers the two actions TokenIssuerProxy (part 003) sends: GetServerPublicKey (the server's
+// which answers the two actions TokenIssuerProxy (TMServerEnabler) sends: GetServerPublicKey (the server's
 // RSA public key blob, Base64) and GetSct (checks the user and password the client encrypted and
 // issues a security context token, signed so that TokenIssuerProxy's check passes). The tokens it
 // issues are kept in a TokenStore that the SOAP service checks every request against.
