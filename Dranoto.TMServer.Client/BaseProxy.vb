@@ -93,8 +93,8 @@ Public MustInherit Class BaseProxy
     ''' <remarks></remarks>
     Public Property Configuration() As Dranoto.TMServer.Client.ProxyConfiguration Implements Dranoto.TMServer.Client.IClientProxy.Configuration
         Get
-            ' Returns the stored reference itself; the CType to the same type converts nothing.
-            Return CType(Me.m_Configuration, Dranoto.TMServer.Client.ProxyConfiguration)
+            ' Returns the stored reference itself.
+            Return Me.m_Configuration
         End Get
         Protected Set(ByVal Value As Dranoto.TMServer.Client.ProxyConfiguration)
             ' This only stores the reference; IsConfigured is not changed here and must be set

@@ -489,9 +489,9 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
     End Sub
 
     Public Overrides Function GetHashCode() As Integer
-        Dim result As Integer = CType(m_IsConfigured.GetHashCode, Integer)
+        Dim result As Integer = m_IsConfigured.GetHashCode
         If m_Configuration IsNot Nothing Then
-            result = result Xor CType(m_Configuration.GetHashCode, Integer)
+            result = result Xor m_Configuration.GetHashCode
         End If
         Return result
     End Function

@@ -60,8 +60,7 @@ Public Class ProxyDictionary
             dictEnum.Reset()
             dictEnum.MoveNext()
             Dim config As DictionaryEntry = CType(dictEnum.Current, DictionaryEntry)
-            Dim first As IClientProxy = CType(config.Value, IClientProxy)
-            Return first
+            Return CType(config.Value, IClientProxy)
         End Get
     End Property
 

@@ -74,9 +74,7 @@ Imports System.Xml
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function BeginScan(ByVal ScanInfo As Dranoto.TMServer.Base.ScanInfo, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState) As System.IAsyncResult Implements IClientProxy.BeginScan
-        Dim Ar As System.IAsyncResult
-        Ar = BeginAsyncCall(ScanInfo, Callback, State, ProxyOperations.Read, "Scan")
-        Return Ar
+        Return BeginAsyncCall(ScanInfo, Callback, State, ProxyOperations.Read, "Scan")
     End Function
 
     ''' <summary>
@@ -90,9 +88,7 @@ Imports System.Xml
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function BeginAddTranslationPair(ByVal TranslationPair As Dranoto.TMServer.Base.TranslationPair, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState) As System.IAsyncResult Implements IClientProxy.BeginAddTranslationPair
-        Dim Ar As System.IAsyncResult
-        Ar = BeginAsyncCall(TranslationPair, Callback, State, ProxyOperations.Write, "AddTranslationPair")
-        Return Ar
+        Return BeginAsyncCall(TranslationPair, Callback, State, ProxyOperations.Write, "AddTranslationPair")
     End Function
 
     ''' <summary>
@@ -106,9 +102,7 @@ Imports System.Xml
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function BeginAddTranslationPairs(ByVal Pairs As Dranoto.TMServer.Base.ProjectTranslationPairs, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState) As System.IAsyncResult Implements IClientProxy.BeginAddTranslationPairs
-        Dim Ar As System.IAsyncResult
-        Ar = BeginAsyncCall(Pairs, Callback, State, ProxyOperations.Write, "AddTranslationPairs")
-        Return Ar
+        Return BeginAsyncCall(Pairs, Callback, State, ProxyOperations.Write, "AddTranslationPairs")
     End Function
 
     ''' <summary>
@@ -254,9 +248,7 @@ Imports System.Xml
 
 #Region "IClientProxy interface methods"
     Public Function BeginBatchScan(ByVal BatchScanInfo As BatchScanInfo, ByVal Callback As System.AsyncCallback, ByVal State As AsyncCallState) As System.IAsyncResult Implements IClientProxy.BeginBatchScan
-        Dim Ar As System.IAsyncResult
-        Ar = BeginAsyncCall(BatchScanInfo, Callback, State, ProxyOperations.Read, "BatchScan")
-        Return Ar
+        Return BeginAsyncCall(BatchScanInfo, Callback, State, ProxyOperations.Read, "BatchScan")
     End Function
 
     Public Function EndBatchScan(ByVal ar As System.IAsyncResult) As BatchScanResult Implements IClientProxy.EndBatchScan
@@ -577,7 +569,6 @@ Imports System.Xml
         Const EVENT_RECEIVER_MAX_PORTS As Integer = 5
         Dim OpenedPort As Boolean
         Dim OpenedPortCounterMax As Integer
-        Dim BaseTmsDestinationUri As String
         Dim BasePort As Integer
         Dim EventReceiverUri As String
 
