@@ -467,7 +467,7 @@ Public Class TMServerEnabler
 		' Each started call gets its own slot index, taken in the order the calls start. For
 		' example, with three proxies where the second throws a configuration exception, the
 		' indexes are 0 and 1 and the results array has length 2.
-		Dim MassAddResult As Integer = 0
+		Dim NextArrayIndex As Integer = 0
 
 		' Perform the request for each of the configured proxies.
 		If Me.m_Proxies.Count > 0 Then
@@ -482,11 +482,11 @@ Public Class TMServerEnabler
 
 					Proxy.BeginAddTranslationPair(TranslationPair, _
 							AddressOf EndAddTranslationPair, _
-							New AsyncCallState(m_Proxies.Key(Proxy), MassAddResult))
+							New AsyncCallState(m_Proxies.Key(Proxy), NextArrayIndex))
 
-					' Increment the MassAddResult
+					' Increment the NextArrayIndex
 
-					MassAddResult += 1
+					NextArrayIndex += 1
 
 					' Increment the number of active calls.
 
@@ -501,7 +501,7 @@ Public Class TMServerEnabler
 
 			' Initialize the m_AddTranslationPairResults object.
 
-			m_AddTranslationPairResults = New MemoryResult(MassAddResult - 1) {}
+			m_AddTranslationPairResults = New MemoryResult(NextArrayIndex - 1) {}
 			End SyncLock
 		End If
 
@@ -1767,16 +1767,16 @@ Public Class TMServerEnabler
 
 		' We want this to be a sort of NOR calculation (no proxies in async).
 		' We'll stick with OR and throw in the NOT for a similar effect.
-		Dim nResults As Boolean
+		Dim AnyInAsyncCall As Boolean
 		' Callers already hold this lock on the same thread. SyncLock is re-entrant for the
 		' owning thread, so this nested lock does not block.
 		SyncLock Me.m_Proxies
 			For Each Proxy As IClientProxy In Me.m_Proxies.Values
 				' If any proxy is in async call, then the result will be TRUE.
-				nResults = nResults Or Proxy.IsInAsyncCall
+				AnyInAsyncCall = AnyInAsyncCall Or Proxy.IsInAsyncCall
 			Next
 		End SyncLock
-		Return nResults
+		Return AnyInAsyncCall
 	End Function
 
 #End Region
@@ -1833,19 +1833,19 @@ Public Class TMServerEnabler
 					Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Proxy event handlers added")
 				End If
 			Else
-				Dim TempProxy As IClientProxy = m_Proxies.Item(NewProxy.Id)
+				Dim ExistingProxy As IClientProxy = m_Proxies.Item(NewProxy.Id)
 				NewProxy.Dispose()
 
-				NewProxyKey = TempProxy.Id
+				NewProxyKey = ExistingProxy.Id
 
 				Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Existing proxy key: " & NewProxyKey)
 
 				If NewProxyKey <> String.Empty Then
 					' The handlers are removed first, so each stays added once.
-					RemoveHandler TempProxy.Progress, AddressOf Me.OnProxyProgress
-					RemoveHandler TempProxy.Completed, AddressOf Me.OnProxyCompleted
-					AddHandler TempProxy.Progress, AddressOf Me.OnProxyProgress
-					AddHandler TempProxy.Completed, AddressOf Me.OnProxyCompleted
+					RemoveHandler ExistingProxy.Progress, AddressOf Me.OnProxyProgress
+					RemoveHandler ExistingProxy.Completed, AddressOf Me.OnProxyCompleted
+					AddHandler ExistingProxy.Progress, AddressOf Me.OnProxyProgress
+					AddHandler ExistingProxy.Completed, AddressOf Me.OnProxyCompleted
 
 					Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Proxy event handlers added")
 				End If
