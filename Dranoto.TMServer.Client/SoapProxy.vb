@@ -501,13 +501,13 @@ Imports System.Xml
             eventreceiverUrl.InnerText = m_EventReceiverUri
             tmsElement.AppendChild(eventreceiverUrl)
             'Add the element to the Header
-            Dim e As XmlElement
+            Dim HeaderElement As XmlElement
             If Envelope.Header Is Nothing Then
-                e = Envelope.CreateHeader
+                HeaderElement = Envelope.CreateHeader
             Else
-                e = Envelope.Header
+                HeaderElement = Envelope.Header
             End If
-            e.AppendChild(tmsElement)
+            HeaderElement.AppendChild(tmsElement)
         End If
     End Sub
 #End Region
@@ -568,12 +568,12 @@ Imports System.Xml
     Protected Sub ConfigureEventReceiver()
         Const EVENT_RECEIVER_MAX_PORTS As Integer = 5
         Dim OpenedPort As Boolean
-        Dim OpenedPortCounterMax As Integer
+        Dim TriedPorts As Integer
         Dim BasePort As Integer
         Dim EventReceiverUri As String
 
         BasePort = 18942
-        OpenedPortCounterMax = 0
+        TriedPorts = 0
         ' Each call creates a new EventReceiver. Because the field is declared WithEvents, the
         ' Progress and Completed handlers are moved to the new instance.
         Me.EventReceiver = New EventReceiver
@@ -586,7 +586,7 @@ Imports System.Xml
         ' Up to EVENT_RECEIVER_MAX_PORTS consecutive ports are tried, starting at BasePort.
         ' For example, with base 18942 and 5 attempts, ports 18942 to 18946 are tried. Only a
         ' SocketException moves on to the next port; any other exception propagates at once.
-        Do Until (OpenedPort) OrElse (OpenedPortCounterMax >= EVENT_RECEIVER_MAX_PORTS)
+        Do Until (OpenedPort) OrElse (TriedPorts >= EVENT_RECEIVER_MAX_PORTS)
             EventReceiverUri = CreateEventReceiverUri(BasePort)
             Dim TmsEventsReceiver As New EndpointReference(New Uri(EventReceiverUri))
             ' SoapReceivers is process-wide in WSE, so an endpoint already registered by
@@ -602,13 +602,13 @@ Imports System.Xml
                     'try with the next port in the range
                     Tracing.Instance.Trace(Tracing.ts.TraceError, "The event receiver port could not be opened. The port may already be in use by another program or another instance.")
                     BasePort += 1
-                    OpenedPortCounterMax += 1
+                    TriedPorts += 1
                 Catch
                     Throw
                 End Try
             Else
                 BasePort += 1
-                OpenedPortCounterMax += 1
+                TriedPorts += 1
             End If
         Loop
 
