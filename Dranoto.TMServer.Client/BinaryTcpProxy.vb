@@ -399,11 +399,11 @@ Public Class BinaryTcpProxy : Inherits BaseProxy : Implements IDisposable
                 Else
                     m_MyService = Nothing
                 End If
-                Dim myService As Design.IBinaryTcpServiceFactory = CType(Activator.GetObject(GetType(Dranoto.TMServer.Design.IService), myConfiguration.DestinationUri & "/BinaryTcpServiceFactory"), Design.IBinaryTcpServiceFactory)
-                If myService IsNot Nothing Then
+                Dim myFactory As Design.IBinaryTcpServiceFactory = CType(Activator.GetObject(GetType(Dranoto.TMServer.Design.IService), myConfiguration.DestinationUri & "/BinaryTcpServiceFactory"), Design.IBinaryTcpServiceFactory)
+                If myFactory IsNot Nothing Then
                     Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Creating remoting instance of Engine")
                     Try
-                        m_MyService = myService.CreateRemoteInstance(myConfiguration.STRUsername, myConfiguration.STRPassword)
+                        m_MyService = myFactory.CreateRemoteInstance(myConfiguration.STRUsername, myConfiguration.STRPassword)
                         Tracing.Instance.Trace(Tracing.ts.TraceVerbose, "Remote Engine instance created")
                         If m_MyService IsNot Nothing Then
                             Configuration = myConfiguration

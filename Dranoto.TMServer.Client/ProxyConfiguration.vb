@@ -46,8 +46,8 @@ Public Class ProxyConfiguration
         Get
             Return Me.m_DestinationUri
         End Get
-        Set(ByVal m_set As String)
-            Me.m_DestinationUri = m_set
+        Set(ByVal value As String)
+            Me.m_DestinationUri = value
         End Set
     End Property
 
@@ -73,8 +73,8 @@ Public Class ProxyConfiguration
         Get
             Return Me.m_ReceiveEvents
         End Get
-        Set(ByVal m_set As Boolean)
-            Me.m_ReceiveEvents = m_set
+        Set(ByVal value As Boolean)
+            Me.m_ReceiveEvents = value
         End Set
     End Property
 
@@ -95,8 +95,8 @@ Public Class ProxyConfiguration
         Get
             Return m_STRDestinationUri
         End Get
-        Set(ByVal m_set As String)
-            m_STRDestinationUri = m_set
+        Set(ByVal value As String)
+            m_STRDestinationUri = value
         End Set
     End Property
 
@@ -113,8 +113,8 @@ Public Class ProxyConfiguration
         Get
             Return Me.m_STRUsername
         End Get
-        Set(ByVal m_set As String)
-            Me.m_STRUsername = m_set
+        Set(ByVal value As String)
+            Me.m_STRUsername = value
         End Set
     End Property
 
