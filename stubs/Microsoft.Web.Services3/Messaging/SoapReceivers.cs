@@ -263,13 +263,13 @@ namespace Microsoft.Web.Services3.Messaging
                     HttpListenerResponse response = context.Response;
                     if (reply == null)
                     {
-                        response.StatusCode = 202;
+                        response.StatusCode = (int)HttpStatusCode.Accepted;
                         response.ContentLength64 = 0;
                     }
                     else
                     {
                         byte[] data = reply.ToBytes();
-                        response.StatusCode = reply.IsFault ? 500 : 200;
+                        response.StatusCode = (int)(reply.IsFault ? HttpStatusCode.InternalServerError : HttpStatusCode.OK);
                         response.ContentType = "text/xml; charset=utf-8";
                         response.ContentLength64 = data.Length;
                         response.OutputStream.Write(data, 0, data.Length);
